@@ -1,0 +1,8 @@
+using System.ComponentModel;
+
+namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
+{
+    public class BindableWallLineCollection : BindingList<BindableWallLine>
+    {
+    }
+}

@@ -1,0 +1,10 @@
+using System;
+using System.ComponentModel;
+
+namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
+{
+    [Serializable]
+    public class BuildingCodeCollection : BindingList<BuildingCode>
+    {
+    }
+}

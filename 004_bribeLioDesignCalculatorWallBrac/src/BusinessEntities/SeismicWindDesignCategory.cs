@@ -1,0 +1,32 @@
+using System;
+using bribeLio.DesignCalculator.Infrastructure.Interface.BusinessEntities;
+using bribeLio.DesignCalculator.WallBracing.Interface.Properties;
+
+namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
+{
+    [Serializable]
+    public class SeismicWindDesignCategory : EnumValue<SeismicWindDesignCategoryKey>
+    {
+        public SeismicWindDesignCategory()
+        {}
+
+        public SeismicWindDesignCategory(SeismicWindDesignCategoryKey SeismicWindDesignCategoryKey)
+            : base(SeismicWindDesignCategoryKey)
+        {}
+
+        protected override void SetValue()
+        {
+            _Value = Resources.ResourceManager.GetString(Key.ToString());
+        }
+
+        public override bool Equals(object obj)
+        {
+            return ((SeismicWindDesignCategory) obj).Key == Key;
+        }
+
+        public override int GetHashCode()
+        {
+            return base.GetHashCode();
+        }
+    }
+}

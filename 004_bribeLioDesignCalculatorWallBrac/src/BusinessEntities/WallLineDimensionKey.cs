@@ -1,0 +1,11 @@
+using System;
+
+namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
+{
+    [Serializable]
+    public enum WallLineDimensionKey
+    {
+        CenterOfOpenings,
+        LeftToRight
+    }
+}

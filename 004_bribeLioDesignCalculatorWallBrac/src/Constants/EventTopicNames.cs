@@ -1,0 +1,7 @@
+namespace bribeLio.DesignCalculator.WallBracing.Interface.Constants
+{
+    public class EventTopicNames : Infrastructure.Interface.Constants.EventTopicNames
+    {
+
+    }
+}

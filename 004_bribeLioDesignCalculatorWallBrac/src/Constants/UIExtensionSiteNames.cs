@@ -1,0 +1,6 @@
+namespace bribeLio.DesignCalculator.WallBracing.Interface.Constants
+{
+    public class UIExtensionSiteNames : Infrastructure.Interface.Constants.UIExtensionSiteNames 
+    {
+    }
+}

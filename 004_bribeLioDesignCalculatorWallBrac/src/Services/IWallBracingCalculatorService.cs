@@ -1,0 +1,10 @@
+using bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities;
+
+namespace bribeLio.DesignCalculator.WallBracing.Interface.Services
+{
+    public interface IWallBracingCalculatorService
+    {
+        WallBracingSolutionCollection GetSolutions(WallLine wall);
+        WallBracingSolutionCollection GetMultipleSolutions(WallLine wall);
+    }
+}

@@ -1,0 +1,238 @@
+/*
+ * Turns the text stored by the older tool into this module's business entities in two steps. Each
+ * public method strips spaces and parses the text into an IRCWallBracingCalculator enum, ignoring
+ * case. A private switch then maps that enum member to the matching key and wraps it in a new
+ * entity. An unknown name makes Enum.Parse throw ArgumentException. A parsed value that no case
+ * handles throws a plain Exception, except for alternate bracing, which falls back to
+ * Not_Applicable. The class holds no state, so the calls can be made in any order.
+ */
+using System;
+using IRCWallBracingCalculator;
+using bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities;
+namespace bribeLio.DesignCalculator.WallBracing.Service
+{
+    public class EnumConversion
+    {
+        /// <summary>
+        /// The text must equal a member name once its spaces are gone, so the underscores in the
+        /// member names must already be in the stored text.
+        /// </summary>
+        public static SeismicWindDesignCategory SeismicDesignCategoryWindSpeed(string sdwc)
+        {
+            sdwc = removeSpaces(sdwc);
+            return getSeismicWindDesignCategoryFromIRCSeismicDesignCateogryAndWindSpeed((SeismicDesignCateogryAndWindSpeed)Enum.Parse(typeof(SeismicDesignCateogryAndWindSpeed),sdwc,true));
+        }
+        public static ConditionSlashStory Condition2003(string cond2003)
+        {
+            cond2003 = removeSpaces(cond2003);
+            return getConditionSlashStoryFromIRCCondition2003((IRCWallBracingCalculator.Condition2003)Enum.Parse(typeof(IRCWallBracingCalculator.Condition2003), cond2003, true));
+        }
+        /// <summary>
+        /// Reads the DesignMethod text, and the result is matched against calculator solutions by
+        /// its Key only.
+        /// </summary>
+        public static BracingMethod DesignMethods(string value)
+        {
+            value = removeSpaces(value);
+            return getBracingMethodFromIRCTypeOfBraceMethod((TypeOfBraceMethod)Enum.Parse(typeof(TypeOfBraceMethod), value, true));
+        }
+        /// <summary>
+        /// Example: "cl to cl" loses its spaces to become "cltocl", which the case-insensitive
+        /// parse matches to CLToCL and the switch maps to CLtoCL.
+        /// </summary>
+        public static WallLineDimension WallLineDimension(string value)
+        {
+            value = removeSpaces(value);
+            return getWallLineDimensionFromIRCWallLineDimensions((WallLineDimensions)Enum.Parse(typeof(WallLineDimensions), value, true));
+        }
+        public static bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities.WallLocation WallLocation (string value)
+        {
+            value = removeSpaces(value);
+            return getWallLocationFromIRCWallLocation ((IRCWallBracingCalculator.WallLocation)Enum.Parse(typeof(IRCWallBracingCalculator.WallLocation), value, true));
+        }
+        /// <summary>
+        /// Unlike the other parsers, this one never throws for an unmatched parsed value; only a
+        /// name that cannot be parsed fails.
+        /// </summary>
+        public static AlternateBracing BracingMethods (string value)
+        {
+            value = removeSpaces(value);
+            return getAlternateBracingFromIRCBracingMethods ((IRCWallBracingCalculator.BracingMethods)Enum.Parse(typeof(IRCWallBracingCalculator.BracingMethods), value, true));
+        }
+	    /// <summary>
+	    /// Removes only the space character, so tabs and other whitespace stay in the text and make
+	    /// the parse fail. A null input throws NullReferenceException.
+	    /// </summary>
+	    private static string removeSpaces (string value)
+	    { 
+            return value.Replace(" ", "");
+	    }
+        /// <summary>
+        /// Enum.Parse also accepts numeric text, so a number matching none of the five members
+        /// below reaches the default and throws.
+        /// </summary>
+        private static SeismicWindDesignCategory getSeismicWindDesignCategoryFromIRCSeismicDesignCateogryAndWindSpeed(SeismicDesignCateogryAndWindSpeed category)
+        {
+            SeismicWindDesignCategoryKey swdcKey;
+            switch (category)
+            {
+                case SeismicDesignCateogryAndWindSpeed.SDC_A:
+                    swdcKey = SeismicWindDesignCategoryKey.SDC_A;
+                    break;
+                case SeismicDesignCateogryAndWindSpeed.SDC_B_SDC_C_WS_LESS_100_MPH:
+                    swdcKey = SeismicWindDesignCategoryKey.SDC_B_SDC_C_WS_LESS_100_MPH;
+                    break;
+                case SeismicDesignCateogryAndWindSpeed.SDC_D0__WS_LESS_100_MPH:
+                    swdcKey = SeismicWindDesignCategoryKey.SDC_D0__WS_LESS_100_MPH;
+                    break;
+                case SeismicDesignCateogryAndWindSpeed.SDC_D1_SDC_D2__WS_LESS_100_MPH:
+                    swdcKey = SeismicWindDesignCategoryKey.SDC_D1_SDC_D2__WS_LESS_100_MPH;
+                    break;
+                case SeismicDesignCateogryAndWindSpeed.SDC_C__WS_GREATER_100_MPH :
+                    swdcKey = SeismicWindDesignCategoryKey.SDC_C__WS_GREATER_100_MPH;
+                    break;
+                default:
+                    // The base Exception type is thrown, so a caller catching a narrower type will
+                    // not catch it.
+                    throw new Exception("You didn't specify your Seismic Wind Cateogry");
+            }
+            return new SeismicWindDesignCategory(swdcKey);
+        }
+        /// <summary>
+        /// Only Interior and Exterior are accepted, and any other parsed value throws.
+        /// </summary>
+        private static bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities.WallLocation getWallLocationFromIRCWallLocation(IRCWallBracingCalculator.WallLocation wallLocation)
+        {
+            WallLocationKey wallLocationKey;
+            switch (wallLocation)
+            {
+                case IRCWallBracingCalculator.WallLocation.Interior:
+                    wallLocationKey = WallLocationKey.Interior;
+                    break;
+                case IRCWallBracingCalculator.WallLocation.Exterior :
+                    wallLocationKey = WallLocationKey.Exterior;
+                    break;
+                default:
+                    throw new Exception("You didn't specify your Wall Location");
+            }
+            return new bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities.WallLocation(wallLocationKey);
+        }
+        /// <summary>
+        /// Maps by the COND number. The calculator's member names differ from the keys for COND_2,
+        /// COND_6 and COND_7, so renaming a member in either enum means editing these cases by
+        /// hand.
+        /// </summary>
+        private static ConditionSlashStory getConditionSlashStoryFromIRCCondition2003(IRCWallBracingCalculator.Condition2003 condition)
+        {
+            ConditionSlashStoryKey conditionSlashStoryKey;
+            switch(condition)
+            {
+                case IRCWallBracingCalculator.Condition2003.One_Story_COND_1:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.One_Story_COND_1;
+                    break;
+                case IRCWallBracingCalculator.Condition2003.Two_Story_Two_Story_COND_2:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.Two_Story_COND_2;
+                    break ;
+                case IRCWallBracingCalculator.Condition2003.Three_Story_COND_3:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.Three_Story_COND_3;
+                    break;
+                case IRCWallBracingCalculator.Condition2003.First_Story_of_Three_Story_COND_4:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.First_Story_of_Three_Story_COND_4;
+                    break;
+                case IRCWallBracingCalculator.Condition2003.Second_Story_of_Three_Story_COND_5:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.Second_Story_of_Three_Story_COND_5;
+                    break;
+                case IRCWallBracingCalculator.Condition2003.Second_Story_Exterior_wall_COND_6:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.Second_Story_of_Two_Story_with_exterior_wall__COND_6;
+                    break;
+                case IRCWallBracingCalculator.Condition2003.Second_Story_Interior_Wall_COND_7:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.Second_Story_of_Two_Story_With_interior_wall__COND_7;
+                    break;
+                default:
+                    throw new Exception("You didn't specify your Condition");
+            }
+            return new ConditionSlashStory( conditionSlashStoryKey);
+        }
+        /// <summary>
+        /// Only the two let-in brace sizes carry over, and every other parsed value becomes
+        /// Not_Applicable rather than an error.
+        /// </summary>
+        private static AlternateBracing getAlternateBracingFromIRCBracingMethods(IRCWallBracingCalculator.BracingMethods bracing)
+        {
+            AlternateBracingKey alternateBrace;
+            switch(bracing)
+            {
+                case IRCWallBracingCalculator.BracingMethods.Let_in_Brace_1x4:
+                    alternateBrace = AlternateBracingKey.Let_in_Brace_1x4;
+                    break;
+                case IRCWallBracingCalculator.BracingMethods.Let_in_Brace_1x6:
+                    alternateBrace = AlternateBracingKey.Let_in_Brace_1x6;
+                    break;
+                default:
+                    alternateBrace = AlternateBracingKey.Not_Applicable;
+                    break;
+
+            }
+            return new AlternateBracing(alternateBrace);
+        }
+        
+        /// <summary>
+        /// The chosen key later decides how LegacyFileTransformationService turns each opening's
+        /// stored distance into a position along the wall.
+        /// </summary>
+        private static WallLineDimension getWallLineDimensionFromIRCWallLineDimensions(WallLineDimensions dimensions)
+        { 
+            WallLineDimensionKey dimension;
+            switch (dimensions)
+            {
+                case WallLineDimensions.CLToCL :
+                    dimension = WallLineDimensionKey.CLtoCL;
+                    break;
+                case WallLineDimensions.FullWall :
+                    dimension = WallLineDimensionKey.FullWall;
+                    break;
+                default:
+                    throw new Exception("You didn't specify Running Dimensions");
+            }
+            return new WallLineDimension(dimension);
+        }
+        /// <summary>
+        /// Maps eight members one to one by name, and any value outside them throws.
+        /// </summary>
+        private static BracingMethod getBracingMethodFromIRCTypeOfBraceMethod(TypeOfBraceMethod method)
+        { 
+            BracingMethodKey bracingMethod;
+            switch (method)
+            {
+                case TypeOfBraceMethod.Method2Glb:
+                    bracingMethod = BracingMethodKey.Method2Glb;
+                    break;
+                case TypeOfBraceMethod.Method2Pdb:
+                    bracingMethod = BracingMethodKey.Method2Pdb;
+                    break;
+                case TypeOfBraceMethod.Method3Glb:
+                    bracingMethod = BracingMethodKey.Method3Glb;
+                    break;
+                case TypeOfBraceMethod.Method3Pbd:
+                    bracingMethod = BracingMethodKey.Method3Pbd;
+                    break;
+                case TypeOfBraceMethod.Method4:
+                    bracingMethod = BracingMethodKey.Method4;
+                    break;
+                case TypeOfBraceMethod.Method5:
+                    bracingMethod = BracingMethodKey.Method5;
+                    break;
+                case TypeOfBraceMethod.Method6:
+                    bracingMethod = BracingMethodKey.Method6;
+                    break;
+                case TypeOfBraceMethod.Sheathed_Wall_With_Unsupported_Edge:
+                    bracingMethod = BracingMethodKey.Sheathed_Wall_With_Unsupported_Edge;
+                    break;
+                default:
+                    throw new Exception("You didn't specify Bracing Method");
+                    
+            }
+            return new BracingMethod(bracingMethod);
+        }
+    }
+}
