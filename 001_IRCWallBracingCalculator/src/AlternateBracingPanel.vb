@@ -27,7 +27,7 @@ Public Class AlternateBracingPanel
     End Sub
 #End Region
 
-    Friend Property StartX() As Single
+    Friend Property StartX() As Single Implements IAlternateBracingPanel.StartX
         Get
             Return _segment.StartX
         End Get
@@ -35,7 +35,7 @@ Public Class AlternateBracingPanel
             _segment.StartX = Value
         End Set
     End Property
-    Friend Property EndX() As Single
+    Friend Property EndX() As Single Implements IAlternateBracingPanel.EndX
         Get
             Return _segment.EndX
         End Get
@@ -50,7 +50,7 @@ Public Class AlternateBracingPanel
     Friend Function Length() As Single Implements ISegment.Length
         Return _segment.Length
     End Function
-    Friend Property BracingMethod() As BracingMethods
+    Friend Property BracingMethod() As BracingMethods Implements IAlternateBracingPanel.BracingMethod
         Get
             Return _bracingMethod
         End Get
@@ -60,7 +60,7 @@ Public Class AlternateBracingPanel
     End Property
     'If the Bracing Method is "-PFH" or "-PF", this property tells the
     'the calculation method whether the panel panel requires tie-down.
-    Friend Property NeedTieDown() As Boolean
+    Friend Property NeedTieDown() As Boolean Implements IAlternateBracingPanel.NeedTieDown
         Get
             Return _needTieDown
         End Get
@@ -73,7 +73,7 @@ Public Class AlternateBracingPanel
     ''' Built on the first read and kept. Changes to BracingMethod or panel length after that do not
     ''' change the label. An empty result is rebuilt on every read.
     ''' </summary>
-    Friend ReadOnly Property ProductLabel() As String
+    Friend ReadOnly Property ProductLabel() As String Implements IAlternateBracingPanel.ProductLabel
         Get
             If _productLabel = "" Then
                 GetProductLable()

@@ -22,7 +22,7 @@ Public Class IRCStandardBracingPanel
 
     Private Sub New()
     End Sub
-    Friend Property StartX() As Single
+    Friend Property StartX() As Single Implements IIRCStandardBracingPanel.StartX
         Get
             Return _segment.StartX
         End Get
@@ -30,7 +30,7 @@ Public Class IRCStandardBracingPanel
             _segment.StartX = Value
         End Set
     End Property
-    Friend Property EndX() As Single
+    Friend Property EndX() As Single Implements IIRCStandardBracingPanel.EndX
         Get
             Return _segment.EndX
         End Get
@@ -47,7 +47,7 @@ Public Class IRCStandardBracingPanel
         Return _segment.CenterX
     End Function
 
-    Friend Property BracingMethod() As TypeOfBraceMethod
+    Friend Property BracingMethod() As TypeOfBraceMethod Implements IIRCStandardBracingPanel.BracingMethod
         Get
             Return _bracingMethod
         End Get
@@ -58,7 +58,7 @@ Public Class IRCStandardBracingPanel
     'If the Bracing Method is "Type-2" or "Type-3" or "Minimum Panel", this property tells the
     'calculation method whether the panel requires tie-down.
 
-    Friend Property NeedTieDown() As Boolean
+    Friend Property NeedTieDown() As Boolean Implements IIRCStandardBracingPanel.NeedTieDown
         Get
             Return _needTieDown
         End Get
@@ -70,7 +70,7 @@ Public Class IRCStandardBracingPanel
     ''' <summary>
     ''' Nothing until assigned. Callers building labels must allow for that.
     ''' </summary>
-    Friend Property MethodLabel() As String
+    Friend Property MethodLabel() As String Implements IIRCStandardBracingPanel.MethodLabel
         Get
             Return _methodLabel
         End Get

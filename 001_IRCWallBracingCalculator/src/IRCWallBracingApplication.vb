@@ -97,6 +97,36 @@ Public Interface IIRCWallBracingOutput
     Property UnbracedWalls() As IGWCollection(Of ISegment)
     Property WarningMessages() As IGWCollection(Of IRCProblemMessage)
     ReadOnly Property CalculationDescription() As String
+    Property SolutionFound() As Boolean
+    Property MethodLabel() As String
+    Property MethodDescLabel() As String
+    Property MethodEnum() As TypeOfBraceMethod
+    Property RequiredLength() As Double
+    Property ProvidedLength() As Single
+    Property CalculatedPercentRequired() As Double
+    Property CalculatedPercentProvided() As Single
+    Property MethodPercentRequiredTableValueUsed() As Double
+    Property StandardIRCBracingPanels() As IRCStandardBracingPanels
+    Property AlternateWallBracingPanels() As AlternateBracingPanels
+End Interface
+
+Public Interface IWallLineSolution
+    Property OpeningSegments() As Segments
+    Property IRCWallBracingOutputs() As IGWCollection(Of IIRCWallBracingOutput)
+End Interface
+
+Public Interface IAlternateBracingPanel
+    Inherits ISegment
+    Property BracingMethod() As BracingMethods
+    Property NeedTieDown() As Boolean
+    ReadOnly Property ProductLabel() As String
+End Interface
+
+Public Interface IIRCStandardBracingPanel
+    Inherits ISegment
+    Property BracingMethod() As TypeOfBraceMethod
+    Property NeedTieDown() As Boolean
+    Property MethodLabel() As String
 End Interface
 
 Public Interface IMethodAnalyzer
@@ -133,6 +163,7 @@ End Interface
 
 Public Interface IOptimumWallSegment
     Inherits IWallSegment
+    Property SubSegments() As OptimumSegments
     Function GetBracedProvidedLength() As Single
     Function GetBracedPhysicalLength() As Single
     Function GetUnbracedPhysicalLength() As Single
@@ -149,12 +180,22 @@ Public Interface IOptimumWallSegment
 End Interface
 
 Public Interface ISegment
+    Property StartX() As Single
+    Property EndX() As Single
     Function CenterX() As Single
     Function Length() As Single
 End Interface
 
 Public Interface IWallSegment
     Inherits ISegment
+    Property WallSegmentType() As TypeOfWallSegment
+    Property StandardIRCBracingPanels() As IRCStandardBracingPanels
+    Property AlternateBracingPanels() As AlternateBracingPanels
+    Property UnbracedWalls() As IGWCollection(Of ISegment)
+    Property AlternatePanelLength() As Integer
+    Property AlternatePanelApplied() As Boolean
+    Property IRCBracingPanelApplied() As Boolean
+    Property AlternateBracingMethod() As BracingMethods
     Property BracingPanelStartSide() As PanelStartSide
     Function BracingPanelCenterToRightSegmentEnd(ByVal minimumLengthIRCPanel As Single, ByVal AlternatePanelLength As Integer) As Single
     Function BracingPanelCenterToLeftSegmentEnd(ByVal minimumLengthIRCPanel As Single, ByVal AlternatePanelLength As Integer) As Single

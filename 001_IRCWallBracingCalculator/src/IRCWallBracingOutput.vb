@@ -47,7 +47,7 @@ Partial Public Class IRCWallBracingOutput
         Return New IRCWallBracingOutput()
 
     End Function
-    Friend Property SolutionFound() As Boolean
+    Friend Property SolutionFound() As Boolean Implements IIRCWallBracingOutput.SolutionFound
         Get
             Return _Solution
         End Get
@@ -67,7 +67,7 @@ Partial Public Class IRCWallBracingOutput
         End Set
     End Property
 
-    Friend Property CalculatedPercentRequired() As Double
+    Friend Property CalculatedPercentRequired() As Double Implements IIRCWallBracingOutput.CalculatedPercentRequired
         Get
             Return _CalculatedPercentRequired
         End Get
@@ -75,7 +75,7 @@ Partial Public Class IRCWallBracingOutput
             _CalculatedPercentRequired = Value
         End Set
     End Property
-    Friend Property CalculatedPercentProvided() As Single
+    Friend Property CalculatedPercentProvided() As Single Implements IIRCWallBracingOutput.CalculatedPercentProvided
         Get
             Return _CalculatedPercentProvided
         End Get
@@ -83,7 +83,7 @@ Partial Public Class IRCWallBracingOutput
             _CalculatedPercentProvided = Value
         End Set
     End Property
-    Friend Property MethodPercentRequiredTableValueUsed() As Double
+    Friend Property MethodPercentRequiredTableValueUsed() As Double Implements IIRCWallBracingOutput.MethodPercentRequiredTableValueUsed
         Get
             Return _MethodPercentRequiredTableValueUsed
         End Get
@@ -91,7 +91,7 @@ Partial Public Class IRCWallBracingOutput
             _MethodPercentRequiredTableValueUsed = Value
         End Set
     End Property
-    Friend Property MethodDescLabel() As String
+    Friend Property MethodDescLabel() As String Implements IIRCWallBracingOutput.MethodDescLabel
         Get
             Return _MethodDescLabel
         End Get
@@ -99,7 +99,7 @@ Partial Public Class IRCWallBracingOutput
             _MethodDescLabel = Value
         End Set
     End Property
-    Friend Property MethodLabel() As String
+    Friend Property MethodLabel() As String Implements IIRCWallBracingOutput.MethodLabel
         Get
             Return _MethodLabel
         End Get
@@ -107,7 +107,7 @@ Partial Public Class IRCWallBracingOutput
             _MethodLabel = Value
         End Set
     End Property
-    Friend Property MethodEnum() As TypeOfBraceMethod
+    Friend Property MethodEnum() As TypeOfBraceMethod Implements IIRCWallBracingOutput.MethodEnum
         Get
             Return _MethodEnum
         End Get
@@ -115,7 +115,7 @@ Partial Public Class IRCWallBracingOutput
             _MethodEnum = Value
         End Set
     End Property
-    Friend Property RequiredLength() As Double
+    Friend Property RequiredLength() As Double Implements IIRCWallBracingOutput.RequiredLength
         Get
             Return _RequiredLength
         End Get
@@ -123,7 +123,7 @@ Partial Public Class IRCWallBracingOutput
             _RequiredLength = Value
         End Set
     End Property
-    Friend Property ProvidedLength() As Single
+    Friend Property ProvidedLength() As Single Implements IIRCWallBracingOutput.ProvidedLength
         Get
             Return _ProvidedLength
         End Get
@@ -132,7 +132,7 @@ Partial Public Class IRCWallBracingOutput
         End Set
     End Property
 
-    Friend Property StandardIRCBracingPanels() As IRCStandardBracingPanels
+    Friend Property StandardIRCBracingPanels() As IRCStandardBracingPanels Implements IIRCWallBracingOutput.StandardIRCBracingPanels
         Get
             Return _IRCStandardbracingPanels
         End Get
@@ -141,7 +141,7 @@ Partial Public Class IRCWallBracingOutput
         End Set
     End Property
 
-    Friend Property AlternateWallBracingPanels() As AlternateBracingPanels
+    Friend Property AlternateWallBracingPanels() As AlternateBracingPanels Implements IIRCWallBracingOutput.AlternateWallBracingPanels
         Get
             Return _AlternatebracingPanels
         End Get

@@ -61,11 +61,11 @@ Friend Class MethodAnalyzerUtilities
 
                     ' Find the most right portion of the furthest right IRC Panel
 
-                    rightMostIRCPanelPoint = RightmostIrcPanelPoint(tempWallBracingOutput.StandardIRCBracingPanels)
+                    rightMostIRCPanelPoint = Me.RightmostIrcPanelPoint(tempWallBracingOutput.StandardIRCBracingPanels)
 
                     '' Find the most left portion of the furthest left IRC Panel
 
-                    leftMostIRCPanelPoint = LeftmostIrcPanelPoint(tempWallBracingOutput.StandardIRCBracingPanels)
+                    leftMostIRCPanelPoint = Me.LeftmostIrcPanelPoint(tempWallBracingOutput.StandardIRCBracingPanels)
 
                     '' Find the most right portion of the furthest right Alternate Panel
 

@@ -23,7 +23,7 @@ Friend Class OptimumWallSegment
         Return New OptimumWallSegment
     End Function
 
-    Friend Property EndX() As Single
+    Friend Property EndX() As Single Implements IWallSegment.EndX
         Get
             Return _wallSegment.EndX
         End Get
@@ -41,7 +41,7 @@ Friend Class OptimumWallSegment
     End Function
 
 
-    Friend Property StartX() As Single
+    Friend Property StartX() As Single Implements IWallSegment.StartX
         Get
             Return _wallSegment.StartX
         End Get
@@ -50,7 +50,7 @@ Friend Class OptimumWallSegment
         End Set
     End Property
 
-    Public Property WallSegmentType() As TypeOfWallSegment
+    Public Property WallSegmentType() As TypeOfWallSegment Implements IWallSegment.WallSegmentType
         Get
             Return _wallSegment.WallSegmentType
         End Get
@@ -59,7 +59,7 @@ Friend Class OptimumWallSegment
         End Set
     End Property
 
-    Friend Property AlternateBracingMethod() As BracingMethods
+    Friend Property AlternateBracingMethod() As BracingMethods Implements IWallSegment.AlternateBracingMethod
         Get
             Return _wallSegment.AlternateBracingMethod
         End Get
@@ -68,7 +68,7 @@ Friend Class OptimumWallSegment
         End Set
     End Property
 
-    Friend Property AlternateBracingPanels() As AlternateBracingPanels
+    Friend Property AlternateBracingPanels() As AlternateBracingPanels Implements IWallSegment.AlternateBracingPanels
         Get
             Return _wallSegment.AlternateBracingPanels
         End Get
@@ -77,7 +77,7 @@ Friend Class OptimumWallSegment
         End Set
     End Property
 
-    Friend Property AlternatePanelApplied() As Boolean
+    Friend Property AlternatePanelApplied() As Boolean Implements IWallSegment.AlternatePanelApplied
         Get
             Return _wallSegment.AlternatePanelApplied
         End Get
@@ -86,7 +86,7 @@ Friend Class OptimumWallSegment
         End Set
     End Property
 
-    Friend Property AlternatePanelLength() As Integer
+    Friend Property AlternatePanelLength() As Integer Implements IWallSegment.AlternatePanelLength
         Get
             Return _wallSegment.AlternatePanelLength
         End Get
@@ -95,7 +95,7 @@ Friend Class OptimumWallSegment
         End Set
     End Property
 
-    Friend Property IRCBracingPanelApplied() As Boolean
+    Friend Property IRCBracingPanelApplied() As Boolean Implements IWallSegment.IRCBracingPanelApplied
         Get
             Return _wallSegment.IRCBracingPanelApplied
         End Get
@@ -104,7 +104,7 @@ Friend Class OptimumWallSegment
         End Set
     End Property
 
-    Friend Property StandardIRCBracingPanels() As IRCStandardBracingPanels
+    Friend Property StandardIRCBracingPanels() As IRCStandardBracingPanels Implements IWallSegment.StandardIRCBracingPanels
         Get
             Return _wallSegment.StandardIRCBracingPanels
         End Get
@@ -113,7 +113,7 @@ Friend Class OptimumWallSegment
         End Set
     End Property
 
-    Friend Property UnbracedWalls() As IGWCollection(Of ISegment)
+    Friend Property UnbracedWalls() As IGWCollection(Of ISegment) Implements IWallSegment.UnbracedWalls
         Get
             Return _wallSegment.UnbracedWalls
         End Get
@@ -546,7 +546,7 @@ Friend Class OptimumWallSegment
     ''' The neighbour searches and regrouping treat index order as left-to-right order along the
     ''' wall. Sort the collection with SortOptimumSegments before use.
     ''' </summary>
-    Friend Property SubSegments() As OptimumSegments
+    Friend Property SubSegments() As OptimumSegments Implements IOptimumWallSegment.SubSegments
         Get
             Return _subSegments
         End Get

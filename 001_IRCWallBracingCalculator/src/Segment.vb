@@ -11,7 +11,7 @@ Public Class Segment
     Private Sub New()
     End Sub
 
-    Friend Property StartX() As Single
+    Friend Property StartX() As Single Implements ISegment.StartX
         Get
             Return _startX
         End Get
@@ -19,7 +19,7 @@ Public Class Segment
             _startX = Value
         End Set
     End Property
-    Friend Property EndX() As Single
+    Friend Property EndX() As Single Implements ISegment.EndX
         Get
             Return _endX
         End Get

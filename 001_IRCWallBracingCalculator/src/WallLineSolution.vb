@@ -16,7 +16,7 @@ Public Class WallLineSolution
     Public Shared Function getInstance() As WallLineSolution
         Return New WallLineSolution
     End Function
-    Friend Property IRCWallBracingOutputs() As IGWCollection(Of IIRCWallBracingOutput)
+    Friend Property IRCWallBracingOutputs() As IGWCollection(Of IIRCWallBracingOutput) Implements IWallLineSolution.IRCWallBracingOutputs
         Get
             Return _IRCWallBracingOutputs
         End Get
@@ -25,7 +25,7 @@ Public Class WallLineSolution
         End Set
     End Property
 
-    Friend Property OpeningSegments() As Segments
+    Friend Property OpeningSegments() As Segments Implements IWallLineSolution.OpeningSegments
         Get
             Return _OpeningSegments
         End Get

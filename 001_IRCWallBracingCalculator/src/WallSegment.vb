@@ -40,7 +40,7 @@ Public Class WallSegment
         Return New WallSegment
     End Function
 
-    Friend Property StartX() As Single
+    Friend Property StartX() As Single Implements IWallSegment.StartX
         Get
             Return _segment.StartX
         End Get
@@ -48,7 +48,7 @@ Public Class WallSegment
             _segment.StartX = Value
         End Set
     End Property
-    Friend Property EndX() As Single
+    Friend Property EndX() As Single Implements IWallSegment.EndX
         Get
             Return _segment.EndX
         End Get
@@ -66,7 +66,7 @@ Public Class WallSegment
 
     End Function
 
-    Friend Property WallSegmentType() As TypeOfWallSegment
+    Friend Property WallSegmentType() As TypeOfWallSegment Implements IWallSegment.WallSegmentType
         Get
             Return _wallSegmentType
         End Get
@@ -75,7 +75,7 @@ Public Class WallSegment
         End Set
     End Property
 
-    Friend Property StandardIRCBracingPanels() As IRCStandardBracingPanels
+    Friend Property StandardIRCBracingPanels() As IRCStandardBracingPanels Implements IWallSegment.StandardIRCBracingPanels
         Get
             Return _IRCStandardbracingPanels
         End Get
@@ -103,7 +103,7 @@ Public Class WallSegment
             _unbracedWalls = Value
         End Set
     End Property
-    Friend Property AlternatePanelLength() As Integer
+    Friend Property AlternatePanelLength() As Integer Implements IWallSegment.AlternatePanelLength
         Get
             Return _alternatePanelLength
         End Get
@@ -111,7 +111,7 @@ Public Class WallSegment
             _alternatePanelLength = Value
         End Set
     End Property
-    Friend Property AlternatePanelApplied() As Boolean
+    Friend Property AlternatePanelApplied() As Boolean Implements IWallSegment.AlternatePanelApplied
         Get
             Return _alternatePanelApplied
         End Get
@@ -120,7 +120,7 @@ Public Class WallSegment
         End Set
     End Property
 
-    Friend Property IRCBracingPanelApplied() As Boolean
+    Friend Property IRCBracingPanelApplied() As Boolean Implements IWallSegment.IRCBracingPanelApplied
         Get
             Return _IRCBracingPanelApplied
         End Get
@@ -128,7 +128,7 @@ Public Class WallSegment
             _IRCBracingPanelApplied = Value
         End Set
     End Property
-    Public Property AlternateBracingMethod() As BracingMethods
+    Public Property AlternateBracingMethod() As BracingMethods Implements IWallSegment.AlternateBracingMethod
         Get
             Return _alternateBracingMethod
         End Get
