@@ -43,7 +43,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
             else
             {
                 // default
-                openings.Dimension = IRCWallBracingCalculator.WallLineDimensions.WALL;
+                openings.Dimension = IRCWallBracingCalculator.WallLineDimensions.Running;
             }
 
             return openings;
@@ -59,13 +59,13 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
                 opening.Distance = Convert.ToDouble(uomService.Convert(System.Convert.ToString(value.OpeningDistances[i]), UOM.DecimalInch, UOM.INTERNAL));
                 opening.Length = Convert.ToDouble(uomService.Convert(System.Convert.ToString(value.OpeningWidths[i]), UOM.DecimalInch, UOM.INTERNAL));
 
-                if (value.Dimension == IRCWallBracingCalculator.WallLineDimensions.OPENING)
+                if (value.Dimension == IRCWallBracingCalculator.WallLineDimensions.Center)
                 {
-                    opening.Dimension = new WallLineDimension(WallLineDimensionKey.OPENING);
+                    opening.Dimension = new WallLineDimension(WallLineDimensionKey.CenterOfOpenings);
                 }
                 else
                 {
-                    opening.Dimension = new WallLineDimension(WallLineDimensionKey.WALL);
+                    opening.Dimension = new WallLineDimension(WallLineDimensionKey.LeftToRight);
                 }
 
                 wallOpenings.Add(opening);
@@ -81,7 +81,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
 
             foreach (BindableWallOpening opening in bindableOpenings)
             {
-                distances[i++] = Convert.ToSingle(uomService.Convert(opening.Distance, UOM.Inch, UOM.DecimalInch));
+                distances[i++] = Convert.ToSingle(uomService.Convert(opening.Distance, UOM.FeetInches, UOM.DecimalInch));
             }
 
             return distances;
@@ -94,7 +94,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
 
             foreach (BindableWallOpening opening in bindableOpenings)
             {
-                lengths[i++] = Convert.ToSingle(uomService.Convert(opening.Length, UOM.Inch, UOM.DecimalInch));
+                lengths[i++] = Convert.ToSingle(uomService.Convert(opening.Length, UOM.FeetInches, UOM.DecimalInch));
             }
 
             return lengths;
@@ -108,13 +108,13 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
         /// <returns></returns>
         protected IRCWallBracingCalculator.WallLineDimensions getOpeningDimention(WallLineDimension wallLineDimension)
         {
-            if (wallLineDimension.Key == WallLineDimensionKey.OPENING)
+            if (wallLineDimension.Key == WallLineDimensionKey.CenterOfOpenings)
             {
-                return IRCWallBracingCalculator.WallLineDimensions.OPENING;
+                return IRCWallBracingCalculator.WallLineDimensions.Center;
             }
             else
             {
-                return IRCWallBracingCalculator.WallLineDimensions.WALL;
+                return IRCWallBracingCalculator.WallLineDimensions.Running;
             }
         }
     }

@@ -51,7 +51,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
                     break;
             }
 
-            string convertedHeight = _UomService.Convert(specificHeight, UOM.Inch, UOM.INTERNAL);
+            string convertedHeight = _UomService.Convert(specificHeight, UOM.FeetInches, UOM.INTERNAL);
             actualHeight = Convert.ToDouble(convertedHeight);
 
             return actualHeight;
@@ -62,27 +62,27 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
             // Allow for some tolerance in the passed value for translating.
             double tolerance = Convert.ToDouble(_UomService.Convert("1", UOM.DecimalInch, UOM.INTERNAL));
 
-            convertedHeight = Convert.ToDouble(_UomService.Convert("8'", UOM.Inch, UOM.INTERNAL));
+            convertedHeight = Convert.ToDouble(_UomService.Convert("8'", UOM.FeetInches, UOM.INTERNAL));
             if (value <= (convertedHeight + tolerance) && value >= (convertedHeight - tolerance))
             {
                 return new WallHeight(WallHeightKey.EightFeet);
             }
-            convertedHeight = Convert.ToDouble(_UomService.Convert("9'", UOM.Inch, UOM.INTERNAL));
+            convertedHeight = Convert.ToDouble(_UomService.Convert("9'", UOM.FeetInches, UOM.INTERNAL));
             if (value <= (convertedHeight + tolerance) && value >= (convertedHeight - tolerance))
             {
                 return new WallHeight(WallHeightKey.NineFeet);
             }
-            convertedHeight = Convert.ToDouble(_UomService.Convert("10'", UOM.Inch, UOM.INTERNAL));
+            convertedHeight = Convert.ToDouble(_UomService.Convert("10'", UOM.FeetInches, UOM.INTERNAL));
             if (value <= (convertedHeight + tolerance) && value >= (convertedHeight - tolerance))
             {
                 return new WallHeight(WallHeightKey.TenFeet);
             }
-            convertedHeight = Convert.ToDouble(_UomService.Convert("11'", UOM.Inch, UOM.INTERNAL));
+            convertedHeight = Convert.ToDouble(_UomService.Convert("11'", UOM.FeetInches, UOM.INTERNAL));
             if (value <= (convertedHeight + tolerance) && value >= (convertedHeight - tolerance))
             {
                 return new WallHeight(WallHeightKey.ElevenFeet);
             }
-            convertedHeight = Convert.ToDouble(_UomService.Convert("12'", UOM.Inch, UOM.INTERNAL));
+            convertedHeight = Convert.ToDouble(_UomService.Convert("12'", UOM.FeetInches, UOM.INTERNAL));
             if (value <= (convertedHeight + tolerance) && value >= (convertedHeight - tolerance))
             {
                 return new WallHeight(WallHeightKey.TwelveFeet);

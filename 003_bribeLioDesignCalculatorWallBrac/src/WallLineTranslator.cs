@@ -44,8 +44,8 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
             wallLine.IsContinuouslySheathed = BusinessToService_IsContinuouslySheathed(value.IsContinuouslySheathed);
             wallLine.HasStoneSlashMasonryVeneer = BusinessToService_HasStoneSlashMasonryVeneer(value.HasStoneSlashMasonryVeneer);
             wallLine.Height = service.Translate<double>(value.Height);
-            wallLine.Length = Convert.ToDouble(_UomService.Convert(value.Length, UOM.Inch, UOM.INTERNAL));
-            wallLine.MaxOpeningHeight = Convert.ToDouble(_UomService.Convert(value.MaxOpeningHeight, UOM.Inch, UOM.INTERNAL));
+            wallLine.Length = Convert.ToDouble(_UomService.Convert(value.Length, UOM.FeetInches, UOM.INTERNAL));
+            wallLine.MaxOpeningHeight = Convert.ToDouble(_UomService.Convert(value.MaxOpeningHeight, UOM.FeetInches, UOM.INTERNAL));
             wallLine.Solutions = value.Solutions;
             wallLine.SelectedSolution = value.SelectedSolution;
 
@@ -73,8 +73,8 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
             wallLine.IsContinuouslySheathed = ServiceToBusiness_IsContinuouslySheathed(value.IsContinuouslySheathed);
             wallLine.HasStoneSlashMasonryVeneer = ServiceToBusiness_HasStoneSlashMasonryVeneer(value.HasStoneSlashMasonryVeneer);
             wallLine.Height = service.Translate<WallHeight>(value.Height);
-            wallLine.Length = _UomService.Convert(value.Length.ToString(), UOM.INTERNAL, UOM.Inch);
-            wallLine.MaxOpeningHeight = _UomService.Convert(value.MaxOpeningHeight.ToString(), UOM.INTERNAL, UOM.Inch);
+            wallLine.Length = _UomService.Convert(value.Length.ToString(), UOM.INTERNAL, UOM.FeetInches);
+            wallLine.MaxOpeningHeight = _UomService.Convert(value.MaxOpeningHeight.ToString(), UOM.INTERNAL, UOM.FeetInches);
             wallLine.Solutions = value.Solutions;
             wallLine.SelectedSolution = value.SelectedSolution;
 

@@ -31,7 +31,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
 
                     WallOpening.Dimension = BindableWallOpening.Dimension;
                     WallOpening.Description = BindableWallOpening.Description;
-                    WallOpening.Length = Convert.ToDouble(_UomService.Convert(BindableWallOpening.Length, UOM.Feet, UOM.Inches));
+                    WallOpening.Length = Convert.ToDouble(_UomService.Convert(BindableWallOpening.Length, UOM.FeetInches, UOM.INTERNAL));
 
 
                     WallOpening.Distance = getWallOpeningDistance(BindableWallOpening, WallOpening, lastWallOpening);
@@ -51,10 +51,10 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
             foreach (WallOpening WallOpening in value) 
             {
                 BindableWallOpening BindableWallOpening = new BindableWallOpening();
-                if (WallOpening.Dimension == null) WallOpening.Dimension = new WallLineDimension(WallLineDimensionKey.CenterOfOpening);
+                if (WallOpening.Dimension == null) WallOpening.Dimension = new WallLineDimension(WallLineDimensionKey.CenterOfOpenings);
                 BindableWallOpening.Dimension = WallOpening.Dimension;
                 BindableWallOpening.Description = WallOpening.Description;
-                BindableWallOpening.Length = _UomService.Convert(WallOpening.Length.ToString(), UOM.Inches, UOM.Feet);
+                BindableWallOpening.Length = _UomService.Convert(WallOpening.Length.ToString(), UOM.INTERNAL, UOM.FeetInches);
 
                 BindableWallOpening.Distance = getBindableWallOpeningDistance(WallOpening, lastWallOpening);
 
@@ -67,9 +67,9 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
 
         protected double getWallOpeningDistance(BindableWallOpening BindableWallOpening, WallOpening WallOpening, WallOpening lastWallOpening)
         {
-            double wallOpeningDistance = Convert.ToDouble(_UomService.Convert(BindableWallOpening.Distance, UOM.Feet, UOM.Inches));
+            double wallOpeningDistance = Convert.ToDouble(_UomService.Convert(BindableWallOpening.Distance, UOM.FeetInches, UOM.INTERNAL));
 
-            if (BindableWallOpening.Dimension.Key == WallLineDimensionKey.CenterOfOpening) {
+            if (BindableWallOpening.Dimension.Key == WallLineDimensionKey.CenterOfOpenings) {
                 if (lastWallOpening == null)
                 {
                     wallOpeningDistance -= (WallOpening.Length / 2);
@@ -93,7 +93,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
         protected string getBindableWallOpeningDistance(WallOpening WallOpening, WallOpening lastWallOpening)
         {
             double bindableWallOpeningDistance;
-            if (WallOpening.Dimension.Key == WallLineDimensionKey.CenterOfOpening)
+            if (WallOpening.Dimension.Key == WallLineDimensionKey.CenterOfOpenings)
             {
                 bindableWallOpeningDistance = getBindableCenterOfOpeningDistance(lastWallOpening, WallOpening);
             }
@@ -101,7 +101,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
                 bindableWallOpeningDistance = getBindableRunningDistance(lastWallOpening, WallOpening);
             }
 
-            string Wallopeningbinddistance= _UomService.Convert(bindableWallOpeningDistance.ToString(), UOM.Inches, UOM.Feet);
+            string Wallopeningbinddistance= _UomService.Convert(bindableWallOpeningDistance.ToString(), UOM.INTERNAL, UOM.FeetInches);
             return Wallopeningbinddistance;
         }
 
