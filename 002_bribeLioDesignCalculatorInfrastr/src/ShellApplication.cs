@@ -12,7 +12,6 @@ using System.Windows.Forms;
 using Infragistics.Win.AppStyling;
 using Microsoft.Practices.CompositeUI;
 using Microsoft.Practices.CompositeUI.WinForms;
-using bribeLio.DesignCalculator.Infrastructure.Interface.Entities;
 using bribeLio.DesignCalculator.Infrastructure.Interface.Constants;
 using bribeLio.DesignCalculator.Infrastructure.Library;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
