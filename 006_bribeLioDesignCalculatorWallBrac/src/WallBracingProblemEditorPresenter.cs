@@ -18,7 +18,6 @@ using bribeLio.DesignCalculator.WallBracing.Interface.EventArgs;
 using Microsoft.Practices.CompositeUI;
 using Microsoft.Practices.CompositeUI.EventBroker;
 using EventArgs=System.EventArgs;
-using bribeLio.DesignCalculator.Infrastructure.Interface.EventArgs;
 
 #endregion
 
@@ -337,8 +336,8 @@ namespace bribeLio.DesignCalculator.WallBracing
             }
 
         /// <summary>
-        /// Condition _5A appears only when the selected category is E. For example, with category E
-        /// the list holds every condition; with any other category _5A is left out.
+        /// Cripple walls appear only when the selected category is D2. For example, with category D2
+        /// the list holds every condition; with any other category cripple walls are left out.
         /// </summary>
         public virtual void PopulateConditionSlashStoryDatasource(SeismicWindDesignCategory seismicWindDesignCategory)
             {
@@ -346,7 +345,7 @@ namespace bribeLio.DesignCalculator.WallBracing
             foreach (ConditionSlashStoryKey key in Enum.GetValues(typeof(ConditionSlashStoryKey)))
                 {
                 var item = new ConditionSlashStory(key);
-                if(item.Key != ConditionSlashStoryKey._5A || seismicWindDesignCategory.Key == SeismicWindDesignCategoryKey.E)
+                if(item.Key != ConditionSlashStoryKey.CrippleWalls || seismicWindDesignCategory.Key == SeismicWindDesignCategoryKey.D2orWind_LT_110mph)
                     {
                     datasource.Add(item);
                     }

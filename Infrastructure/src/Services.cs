@@ -9,23 +9,6 @@ using Microsoft.Practices.CompositeUI;
 
 namespace bribeLio.DesignCalculator.Infrastructure.Interface.BusinessEntities
 {
-    /// <summary>
-    /// Units of measure; each name has one meaning. Lengths in the business entities are
-    /// millimetres. Numbers are written and read in the current culture; feet and inches text
-    /// reads like 30' 6 1/2".
-    /// </summary>
-    public enum UOM
-    {
-        // millimetres, a number
-        INTERNAL, MM, Millimeter, Millimeters, Metric,
-        // inches, a number
-        Inch, Inches, DecimalInch, IMPERIALINCH,
-        // feet, a number
-        Feet, DecimalFeet,
-        // feet and inches text, to the sixteenth of an inch
-        FeetInches, IMPERIALFEET, FtInPrime16, FractionalFeet, Imperial,
-    }
-
     /// <summary>A menu item: where it goes, its look, and the command a click runs.</summary>
     public class MenuItemInfo
     {
@@ -78,6 +61,23 @@ namespace bribeLio.DesignCalculator.Infrastructure.Interface.BusinessEntities
 
 namespace bribeLio.DesignCalculator.Infrastructure.Interface.Services
 {
+    /// <summary>
+    /// Units of measure; each name has one meaning. Lengths in the business entities are
+    /// millimetres. Numbers are written and read in the current culture; feet and inches text
+    /// reads like 30' 6 1/2".
+    /// </summary>
+    public enum UOM
+    {
+        // millimetres, a number
+        INTERNAL, MM, Millimeter, Millimeters, Metric,
+        // inches, a number
+        Inch, Inches, DecimalInch, IMPERIALINCH,
+        // feet, a number
+        Feet, DecimalFeet,
+        // feet and inches text, to the sixteenth of an inch
+        FeetInches, IMPERIALFEET, FtInPrime16, FractionalFeet, Imperial,
+    }
+
     public interface IUnitOfMeasureService
     {
         /// <summary>Converts a length from one unit to another; FormatException for text that is no length.</summary>

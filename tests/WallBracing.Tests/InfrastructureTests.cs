@@ -4,6 +4,7 @@ using System.Linq;
 using System.Windows.Forms;
 using bribeLio.DesignCalculator.Infrastructure.Interface.ApplicationExceptions;
 using bribeLio.DesignCalculator.Infrastructure.Interface.BusinessEntities;
+using bribeLio.DesignCalculator.Infrastructure.Interface.Services;
 using bribeLio.DesignCalculator.Infrastructure.Library;
 using Microsoft.Practices.CompositeUI;
 using Microsoft.Practices.CompositeUI.Commands;

@@ -144,6 +144,16 @@ namespace bribeLio.DesignCalculator.WallBracing.Properties {
         /// <summary>
         ///   Looks up a localized resource of type System.Drawing.Bitmap.
         /// </summary>
+        internal static System.Drawing.Bitmap DRAVARIX_Logo {
+            get {
+                object obj = ResourceManager.GetObject("DRAVARIX_Logo", resourceCulture);
+                return ((System.Drawing.Bitmap)(obj));
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized resource of type System.Drawing.Bitmap.
+        /// </summary>
         internal static System.Drawing.Bitmap bribeLioShearBrace {
             get {
                 object obj = ResourceManager.GetObject("bribeLioShearBrace", resourceCulture);

@@ -76,20 +76,20 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             SeismicWindDesignCategoryKey swdcKey;
             switch (category)
             {
-                case SeismicDesignCateogryAndWindSpeed.SDC_A:
-                    swdcKey = SeismicWindDesignCategoryKey.SDC_A;
+                case SeismicDesignCateogryAndWindSpeed.AandBorWind100mph:
+                    swdcKey = SeismicWindDesignCategoryKey.AandBorWind_LT_100mph;
                     break;
-                case SeismicDesignCateogryAndWindSpeed.SDC_B_SDC_C_WS_LESS_100_MPH:
-                    swdcKey = SeismicWindDesignCategoryKey.SDC_B_SDC_C_WS_LESS_100_MPH;
+                case SeismicDesignCateogryAndWindSpeed.CorWind110mph:
+                    swdcKey = SeismicWindDesignCategoryKey.CorWind_LT_110mph;
                     break;
-                case SeismicDesignCateogryAndWindSpeed.SDC_D0__WS_LESS_100_MPH:
-                    swdcKey = SeismicWindDesignCategoryKey.SDC_D0__WS_LESS_100_MPH;
+                case SeismicDesignCateogryAndWindSpeed.D0orWind110mph:
+                    swdcKey = SeismicWindDesignCategoryKey.D0orWind_LT_110mph;
                     break;
-                case SeismicDesignCateogryAndWindSpeed.SDC_D1_SDC_D2__WS_LESS_100_MPH:
-                    swdcKey = SeismicWindDesignCategoryKey.SDC_D1_SDC_D2__WS_LESS_100_MPH;
+                case SeismicDesignCateogryAndWindSpeed.D1orWind110mph:
+                    swdcKey = SeismicWindDesignCategoryKey.D1orWind_LT_110mph;
                     break;
-                case SeismicDesignCateogryAndWindSpeed.SDC_C__WS_GREATER_100_MPH :
-                    swdcKey = SeismicWindDesignCategoryKey.SDC_C__WS_GREATER_100_MPH;
+                case SeismicDesignCateogryAndWindSpeed.D2orWind110mph :
+                    swdcKey = SeismicWindDesignCategoryKey.D2orWind_LT_110mph;
                     break;
                 default:
                     // The base Exception type is thrown, so a caller catching a narrower type will
@@ -107,10 +107,10 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             switch (wallLocation)
             {
                 case IRCWallBracingCalculator.WallLocation.Interior:
-                    wallLocationKey = WallLocationKey.Interior;
+                    wallLocationKey = WallLocationKey.InteriorWall;
                     break;
                 case IRCWallBracingCalculator.WallLocation.Exterior :
-                    wallLocationKey = WallLocationKey.Exterior;
+                    wallLocationKey = WallLocationKey.ExteriorWall;
                     break;
                 default:
                     throw new Exception("You didn't specify your Wall Location");
@@ -127,26 +127,26 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             ConditionSlashStoryKey conditionSlashStoryKey;
             switch(condition)
             {
-                case IRCWallBracingCalculator.Condition2003.One_Story_COND_1:
-                    conditionSlashStoryKey = ConditionSlashStoryKey.One_Story_COND_1;
+                case IRCWallBracingCalculator.Condition2003.OneStory:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.OneStory;
                     break;
-                case IRCWallBracingCalculator.Condition2003.Two_Story_Two_Story_COND_2:
-                    conditionSlashStoryKey = ConditionSlashStoryKey.Two_Story_COND_2;
+                case IRCWallBracingCalculator.Condition2003.TopOfTwoStory:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.TopOfTwoStory;
                     break ;
-                case IRCWallBracingCalculator.Condition2003.Three_Story_COND_3:
-                    conditionSlashStoryKey = ConditionSlashStoryKey.Three_Story_COND_3;
+                case IRCWallBracingCalculator.Condition2003.TopOfThreeStory:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.TopOfThreeStory;
                     break;
-                case IRCWallBracingCalculator.Condition2003.First_Story_of_Three_Story_COND_4:
-                    conditionSlashStoryKey = ConditionSlashStoryKey.First_Story_of_Three_Story_COND_4;
+                case IRCWallBracingCalculator.Condition2003.FirstStoryOfTwoStory:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.FirstStoryOfTwoStroy;
                     break;
-                case IRCWallBracingCalculator.Condition2003.Second_Story_of_Three_Story_COND_5:
-                    conditionSlashStoryKey = ConditionSlashStoryKey.Second_Story_of_Three_Story_COND_5;
+                case IRCWallBracingCalculator.Condition2003.SecondStoryOfThreeStory:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.SecondStoryOfThreeStory;
                     break;
-                case IRCWallBracingCalculator.Condition2003.Second_Story_Exterior_wall_COND_6:
-                    conditionSlashStoryKey = ConditionSlashStoryKey.Second_Story_of_Two_Story_with_exterior_wall__COND_6;
+                case IRCWallBracingCalculator.Condition2003.FirstStoryOfThreeStory:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.FirstStoryOfThreeStory;
                     break;
-                case IRCWallBracingCalculator.Condition2003.Second_Story_Interior_Wall_COND_7:
-                    conditionSlashStoryKey = ConditionSlashStoryKey.Second_Story_of_Two_Story_With_interior_wall__COND_7;
+                case IRCWallBracingCalculator.Condition2003.CrippleWalls:
+                    conditionSlashStoryKey = ConditionSlashStoryKey.CrippleWalls;
                     break;
                 default:
                     throw new Exception("You didn't specify your Condition");
@@ -162,14 +162,14 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             AlternateBracingKey alternateBrace;
             switch(bracing)
             {
-                case IRCWallBracingCalculator.BracingMethods.Let_in_Brace_1x4:
-                    alternateBrace = AlternateBracingKey.Let_in_Brace_1x4;
+                case IRCWallBracingCalculator.BracingMethods.bribeLioShearBrace:
+                    alternateBrace = AlternateBracingKey.bribeLioShearBrace;
                     break;
-                case IRCWallBracingCalculator.BracingMethods.Let_in_Brace_1x6:
-                    alternateBrace = AlternateBracingKey.Let_in_Brace_1x6;
+                case IRCWallBracingCalculator.BracingMethods.IRCAlternateBraceWallPanels:
+                    alternateBrace = AlternateBracingKey.IRC_AlternateBracedWallPanels;
                     break;
                 default:
-                    alternateBrace = AlternateBracingKey.Not_Applicable;
+                    alternateBrace = AlternateBracingKey.None;
                     break;
 
             }
@@ -185,11 +185,11 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             WallLineDimensionKey dimension;
             switch (dimensions)
             {
-                case WallLineDimensions.CLToCL :
-                    dimension = WallLineDimensionKey.CLtoCL;
+                case WallLineDimensions.Running :
+                    dimension = WallLineDimensionKey.LeftToRight;
                     break;
-                case WallLineDimensions.FullWall :
-                    dimension = WallLineDimensionKey.FullWall;
+                case WallLineDimensions.Center :
+                    dimension = WallLineDimensionKey.CenterOfOpenings;
                     break;
                 default:
                     throw new Exception("You didn't specify Running Dimensions");
@@ -204,17 +204,17 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             BracingMethodKey bracingMethod;
             switch (method)
             {
-                case TypeOfBraceMethod.Method2Glb:
-                    bracingMethod = BracingMethodKey.Method2Glb;
+                case TypeOfBraceMethod.Method1:
+                    bracingMethod = BracingMethodKey.Method1;
                     break;
-                case TypeOfBraceMethod.Method2Pdb:
-                    bracingMethod = BracingMethodKey.Method2Pdb;
+                case TypeOfBraceMethod.Method2:
+                    bracingMethod = BracingMethodKey.Method2;
                     break;
-                case TypeOfBraceMethod.Method3Glb:
-                    bracingMethod = BracingMethodKey.Method3Glb;
+                case TypeOfBraceMethod.Method3:
+                    bracingMethod = BracingMethodKey.Method3;
                     break;
-                case TypeOfBraceMethod.Method3Pbd:
-                    bracingMethod = BracingMethodKey.Method3Pbd;
+                case TypeOfBraceMethod.Method7:
+                    bracingMethod = BracingMethodKey.Method7;
                     break;
                 case TypeOfBraceMethod.Method4:
                     bracingMethod = BracingMethodKey.Method4;
@@ -225,8 +225,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 case TypeOfBraceMethod.Method6:
                     bracingMethod = BracingMethodKey.Method6;
                     break;
-                case TypeOfBraceMethod.Sheathed_Wall_With_Unsupported_Edge:
-                    bracingMethod = BracingMethodKey.Sheathed_Wall_With_Unsupported_Edge;
+                case TypeOfBraceMethod.Method8:
+                    bracingMethod = BracingMethodKey.Method8;
                     break;
                 default:
                     throw new Exception("You didn't specify Bracing Method");

@@ -100,7 +100,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 defaultWallBracingSolution = defaultMethodSolutionSet.GetSolution(BracingMethodKey.Method3);
                 if (defaultWallBracingSolution == null)
                 {
-                    defaultWallBracingSolution = defaultMethodSolutionSet.GetSolution(BracingMethodKey.SWH);
+                    defaultWallBracingSolution = defaultMethodSolutionSet.GetSolution(BracingMethodKey.AlternateBracingOnly);
                 }
                 retrunSolutionSet.Add(defaultWallBracingSolution);
 
@@ -443,28 +443,28 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         /// <returns></returns>
         protected BracingType getBracedType(IRCWallBracingCalculator.BracingMethods bracingMethod, string productLabel)
         {
-            // The first matching size in the label wins. For SWH, a label containing 12x gives
-            // SWH12 and any other gives SWH15; for HPA, 16x is checked, then 18x, with HPA20 as
-            // the default.
-            if (bracingMethod == BracingMethods.SWH)
+            // The first matching size in the label wins. For the shear brace, a label containing
+            // 12x gives ISB12 and any other gives ISB18; for the shear panel, 16x is checked, then
+            // 18x, with ISP24 as the default.
+            if (bracingMethod == BracingMethods.bribeLioShearBrace)
             {
-                if (productLabel.Contains("12x")) { return new BracingType(ilBracingTypeKey.SWH12); }
-                else { return new BracingType(ilBracingTypeKey.SWH15); }
+                if (productLabel.Contains("12x")) { return new BracingType(ilBracingTypeKey.ISB12); }
+                else { return new BracingType(ilBracingTypeKey.ISB18); }
             }
-            else if (bracingMethod == BracingMethods.HPA)
+            else if (bracingMethod == BracingMethods.bribeLioShearPanel)
             {
-                if (productLabel.Contains("16x")) { return new BracingType(ilBracingTypeKey.HPA16); }
-                else if (productLabel.Contains("18x")) { return new BracingType(ilBracingTypeKey.HPA18); }
-                else { return new BracingType(ilBracingTypeKey.HPA20); }
+                if (productLabel.Contains("16x")) { return new BracingType(ilBracingTypeKey.ISP16); }
+                else if (productLabel.Contains("18x")) { return new BracingType(ilBracingTypeKey.ISP18); }
+                else { return new BracingType(ilBracingTypeKey.ISP24); }
             }
             else
             {
-                // Every method other than SWH and HPA is read as a GB panel. The label is checked
-                // for 28x, 32x and 38x in that order, with GB48 as the default.
-                if (productLabel.Contains("28x")) { return new BracingType(ilBracingTypeKey.GB28); }
-                else if (productLabel.Contains("32x")) { return new BracingType(ilBracingTypeKey.GB32); }
-                else if (productLabel.Contains("38x")) { return new BracingType(ilBracingTypeKey.GB38); }
-                else { return new BracingType(ilBracingTypeKey.GB48); }
+                // Every other method is read as an IRC alternate panel. The label is checked for
+                // 28x, 32x and 38x in that order, with IRC42 as the default.
+                if (productLabel.Contains("28x")) { return new BracingType(ilBracingTypeKey.IRC28); }
+                else if (productLabel.Contains("32x")) { return new BracingType(ilBracingTypeKey.IRC32); }
+                else if (productLabel.Contains("38x")) { return new BracingType(ilBracingTypeKey.IRC38); }
+                else { return new BracingType(ilBracingTypeKey.IRC42); }
             }
         }
 
@@ -475,9 +475,9 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         /// <returns></returns>
         protected BracingMethod getMethod(IRCWallBracingCalculator.TypeOfBraceMethod typeOfBraceMethod, string methodLabel)
         {
-            // This exact label takes priority over the enum and always yields SWH; an enum value
-            // outside Method1 to Method8 also yields SWH.
-            if (methodLabel.Equals("Alternate bracing only")) { return new BracingMethod(BracingMethodKey.SWH); }
+            // This exact label takes priority over the enum and always yields AlternateBracingOnly;
+            // an enum value outside Method1 to Method8 also yields AlternateBracingOnly.
+            if (methodLabel.Equals("Alternate bracing only")) { return new BracingMethod(BracingMethodKey.AlternateBracingOnly); }
             else
             {
                 switch (typeOfBraceMethod)
@@ -500,7 +500,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                         return new BracingMethod(BracingMethodKey.Method8);
                 }
             }
-            return new BracingMethod(BracingMethodKey.SWH);
+            return new BracingMethod(BracingMethodKey.AlternateBracingOnly);
         }
 
         /// <summary>
@@ -527,10 +527,10 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // before the calculator runs.
             switch (wallLocation.Key)
             {
-                case WallLocationKey.InteriorBraceWall:
-                    return IRCWallBracingCalculator.WallLocation.InteriorWall;
+                case WallLocationKey.InteriorWall:
+                    return IRCWallBracingCalculator.WallLocation.Interior;
                 case WallLocationKey.ExteriorWall:
-                    return IRCWallBracingCalculator.WallLocation.ExteriorWall;
+                    return IRCWallBracingCalculator.WallLocation.Exterior;
                 default:
                     throw new Exception("You didn't specify your Wall Location");
             }
@@ -543,16 +543,15 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         /// <returns></returns>
         protected IRCWallBracingCalculator.BracingMethods getBracing(AlternateBracing bracing)
         {
-            // The HPA key maps to the calculator's combined SWHandHPA option, and any key other
-            // than SWH or HPA maps to GB.
+            // Each key maps to the calculator's option of the same meaning; None to None.
             switch (bracing.Key)
             {
-                case AlternateBracingKey.SWH:
-                    return IRCWallBracingCalculator.BracingMethods.SWH;
-                case AlternateBracingKey.HPA:
-                    return IRCWallBracingCalculator.BracingMethods.SWHandHPA;
+                case AlternateBracingKey.bribeLioShearBrace:
+                    return IRCWallBracingCalculator.BracingMethods.bribeLioShearBrace;
+                case AlternateBracingKey.IRC_AlternateBracedWallPanels:
+                    return IRCWallBracingCalculator.BracingMethods.IRCAlternateBraceWallPanels;
                 default:
-                    return IRCWallBracingCalculator.BracingMethods.GB;
+                    return IRCWallBracingCalculator.BracingMethods.None;
             }
         }
 
@@ -567,20 +566,20 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // and throws.
             switch (conditionStory.Key)
             {
-                case ConditionSlashStoryKey.one:
-                    return IRCWallBracingCalculator.Condition2003.one;
-                case ConditionSlashStoryKey.two:
-                    return IRCWallBracingCalculator.Condition2003.two;
-                case ConditionSlashStoryKey.one_over_two:
-                    return IRCWallBracingCalculator.Condition2003.one_over_two;
-                case ConditionSlashStoryKey.two_over_one:
-                    return IRCWallBracingCalculator.Condition2003.two_over_one;
-                case ConditionSlashStoryKey.one_over_one:
-                    return IRCWallBracingCalculator.Condition2003.one_over_one;
-                case ConditionSlashStoryKey.two_over_two:
-                    return IRCWallBracingCalculator.Condition2003.two_over_two;
-                case ConditionSlashStoryKey.two_over_two_over_one:
-                    return IRCWallBracingCalculator.Condition2003.two_over_two_over_one;
+                case ConditionSlashStoryKey.OneStory:
+                    return IRCWallBracingCalculator.Condition2003.OneStory;
+                case ConditionSlashStoryKey.TopOfTwoStory:
+                    return IRCWallBracingCalculator.Condition2003.TopOfTwoStory;
+                case ConditionSlashStoryKey.TopOfThreeStory:
+                    return IRCWallBracingCalculator.Condition2003.TopOfThreeStory;
+                case ConditionSlashStoryKey.FirstStoryOfTwoStroy:
+                    return IRCWallBracingCalculator.Condition2003.FirstStoryOfTwoStory;
+                case ConditionSlashStoryKey.SecondStoryOfThreeStory:
+                    return IRCWallBracingCalculator.Condition2003.SecondStoryOfThreeStory;
+                case ConditionSlashStoryKey.FirstStoryOfThreeStory:
+                    return IRCWallBracingCalculator.Condition2003.FirstStoryOfThreeStory;
+                case ConditionSlashStoryKey.CrippleWalls:
+                    return IRCWallBracingCalculator.Condition2003.CrippleWalls;
             }
             throw new Exception("You didn't specify your Condition");
         }
@@ -596,16 +595,16 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // Five categories are mapped; any other key falls out of the switch and throws.
             switch (category.Key)
             {
-                case SeismicWindDesignCategoryKey.A_B_C_OR_ANY_LOW_WIND_AREAS:
-                    return IRCWallBracingCalculator.SeismicDesignCateogryAndWindSpeed.A_B_C_OR_ANY_LOW_WIND_AREAS;
-                case SeismicWindDesignCategoryKey.HIGH_WIND_AREAS:
-                    return IRCWallBracingCalculator.SeismicDesignCateogryAndWindSpeed.HIGH_WIND_AREAS;
-                case SeismicWindDesignCategoryKey.D0:
-                    return IRCWallBracingCalculator.SeismicDesignCateogryAndWindSpeed.D0;
-                case SeismicWindDesignCategoryKey.D1:
-                    return IRCWallBracingCalculator.SeismicDesignCateogryAndWindSpeed.D1;
-                case SeismicWindDesignCategoryKey.D2:
-                    return IRCWallBracingCalculator.SeismicDesignCateogryAndWindSpeed.D2;
+                case SeismicWindDesignCategoryKey.AandBorWind_LT_100mph:
+                    return IRCWallBracingCalculator.SeismicDesignCateogryAndWindSpeed.AandBorWind100mph;
+                case SeismicWindDesignCategoryKey.CorWind_LT_110mph:
+                    return IRCWallBracingCalculator.SeismicDesignCateogryAndWindSpeed.CorWind110mph;
+                case SeismicWindDesignCategoryKey.D0orWind_LT_110mph:
+                    return IRCWallBracingCalculator.SeismicDesignCateogryAndWindSpeed.D0orWind110mph;
+                case SeismicWindDesignCategoryKey.D1orWind_LT_110mph:
+                    return IRCWallBracingCalculator.SeismicDesignCateogryAndWindSpeed.D1orWind110mph;
+                case SeismicWindDesignCategoryKey.D2orWind_LT_110mph:
+                    return IRCWallBracingCalculator.SeismicDesignCateogryAndWindSpeed.D2orWind110mph;
             }
             throw new Exception("You didn't specify your Seismic Wind Cateogry");
         }
@@ -776,7 +775,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 && (solution.BracedWallLine.Location.Key != WallLocationKey.ExteriorWall))
             {
                 if (solution.Method.Key == BracingMethodKey.Method3
-                    || solution.Method.Key == BracingMethodKey.SWH) { maxDistanceFromEndOfWal = 96; }
+                    || solution.Method.Key == BracingMethodKey.AlternateBracingOnly) { maxDistanceFromEndOfWal = 96; }
                 else { maxDistanceFromEndOfWal = 0; }
             }
             return Convert.ToDouble(_UOM_Service.Convert(maxDistanceFromEndOfWal.ToString(), UOM.Inch,   UOM.Millimeter));
@@ -790,9 +789,9 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         protected bool SeismicCategoryIsInD(SeismicWindDesignCategory seismicWindDesignCategory)
         {
             // True for D0, D1 and D2 only; the low-wind and high-wind categories give false.
-            return (seismicWindDesignCategory.Key == SeismicWindDesignCategoryKey.D0
-                         || seismicWindDesignCategory.Key == SeismicWindDesignCategoryKey.D1
-                         || seismicWindDesignCategory.Key == SeismicWindDesignCategoryKey.D2);
+            return (seismicWindDesignCategory.Key == SeismicWindDesignCategoryKey.D0orWind_LT_110mph
+                         || seismicWindDesignCategory.Key == SeismicWindDesignCategoryKey.D1orWind_LT_110mph
+                         || seismicWindDesignCategory.Key == SeismicWindDesignCategoryKey.D2orWind_LT_110mph);
         }
 
         /// <summary>
@@ -838,13 +837,13 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             int height = Convert.ToInt32(_UOM_Service.Convert(wallHeight.ToString(), UOM.Millimeter, UOM.Feet));
             // isSWH covers both SWH sizes, and every other alternate type falls into the GB rows.
             // isNotA_B_C is true for D0, D1 and D2.
-            bool isSWH = (type.Key == ilBracingTypeKey.SWH12 || type.Key == ilBracingTypeKey.SWH15);
-            bool isNotA_B_C = (category.Key == SeismicWindDesignCategoryKey.D0
-                                || category.Key == SeismicWindDesignCategoryKey.D1
-                                || category.Key == SeismicWindDesignCategoryKey.D2);
+            bool isSWH = (type.Key == ilBracingTypeKey.ISB12 || type.Key == ilBracingTypeKey.ISB18);
+            bool isNotA_B_C = (category.Key == SeismicWindDesignCategoryKey.D0orWind_LT_110mph
+                                || category.Key == SeismicWindDesignCategoryKey.D1orWind_LT_110mph
+                                || category.Key == SeismicWindDesignCategoryKey.D2orWind_LT_110mph);
 
             // These two story conditions have no entry at any height and get -1.
-            if (story.Key == ConditionSlashStoryKey.one_over_two || story.Key == ConditionSlashStoryKey.two_over_two_over_one)
+            if (story.Key == ConditionSlashStoryKey.TopOfThreeStory || story.Key == ConditionSlashStoryKey.CrippleWalls)
             {
                 minimumLength = -1;
             }
@@ -859,12 +858,12 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     case 8:
                         if (isSWH)
                         {
-                            if (story.Key == ConditionSlashStoryKey.two
-                                || story.Key == ConditionSlashStoryKey.two_over_two) { minimumLength = 18; }
+                            if (story.Key == ConditionSlashStoryKey.TopOfTwoStory
+                                || story.Key == ConditionSlashStoryKey.FirstStoryOfThreeStory) { minimumLength = 18; }
                             else { minimumLength = 12; }
                         }
-                        else if (story.Key == ConditionSlashStoryKey.one
-                            || story.Key == ConditionSlashStoryKey.two_over_one)
+                        else if (story.Key == ConditionSlashStoryKey.OneStory
+                            || story.Key == ConditionSlashStoryKey.FirstStoryOfTwoStroy)
                         {
                             if (isNotA_B_C) { minimumLength = 32; }
                             else { minimumLength = 28; }
@@ -875,12 +874,12 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     case 9:
                         if (isSWH)
                         {
-                            if (story.Key == ConditionSlashStoryKey.two
-                                || story.Key == ConditionSlashStoryKey.two_over_two) { minimumLength = 18; }
+                            if (story.Key == ConditionSlashStoryKey.TopOfTwoStory
+                                || story.Key == ConditionSlashStoryKey.FirstStoryOfThreeStory) { minimumLength = 18; }
                             else { minimumLength = 12; }
                         }
-                        else if (story.Key == ConditionSlashStoryKey.one
-                            || story.Key == ConditionSlashStoryKey.two_over_one)
+                        else if (story.Key == ConditionSlashStoryKey.OneStory
+                            || story.Key == ConditionSlashStoryKey.FirstStoryOfTwoStroy)
                         {
                             minimumLength = 32;
                         }
@@ -888,8 +887,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                         break;
                     case 10:
                         if (isSWH) { minimumLength = 18; }
-                        else if (story.Key == ConditionSlashStoryKey.one
-                            || story.Key == ConditionSlashStoryKey.two_over_one)
+                        else if (story.Key == ConditionSlashStoryKey.OneStory
+                            || story.Key == ConditionSlashStoryKey.FirstStoryOfTwoStroy)
                         {
                             minimumLength = 32;
                         }
@@ -897,8 +896,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                         break;
                     case 11:
                         if (isSWH) { minimumLength = 18; }
-                        else if (story.Key == ConditionSlashStoryKey.one
-                            || story.Key == ConditionSlashStoryKey.two_over_one)
+                        else if (story.Key == ConditionSlashStoryKey.OneStory
+                            || story.Key == ConditionSlashStoryKey.FirstStoryOfTwoStroy)
                         {
                             if (isNotA_B_C) { minimumLength = -1; }
                             else { minimumLength = 38; }
@@ -907,8 +906,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                         break;
                     case 12:
                         if (isSWH) { minimumLength = 18; }
-                        else if (story.Key == ConditionSlashStoryKey.one
-                            || story.Key == ConditionSlashStoryKey.two_over_one)
+                        else if (story.Key == ConditionSlashStoryKey.OneStory
+                            || story.Key == ConditionSlashStoryKey.FirstStoryOfTwoStroy)
                         {
                             if (isNotA_B_C) { minimumLength = -1; }
                             else { minimumLength = 42; }
@@ -940,7 +939,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // Checked in order: GB Method5 on an interior brace wall needs 8 ft, Method1 is scaled
             // from wall height, continuous sheathing uses the opening-height rules, and everything
             // else needs 4 ft. All results are in millimeters.
-            if (location.Key == WallLocationKey.InteriorBraceWall
+            if (location.Key == WallLocationKey.InteriorWall
                 && method.Key == BracingMethodKey.Method5)//gb interior walls
             {
                 minimumLength = Convert.ToDouble(_UOM_Service.Convert(8.ToString(),

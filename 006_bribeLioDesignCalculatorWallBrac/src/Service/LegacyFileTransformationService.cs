@@ -64,7 +64,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             wallBracingProblem.SeismicWindDesignCategory = this.getSeismicWindDesignCategoryFromXML(rootNode);
             // The building code is fixed here rather than read from the file, and each wall line
             // gets the same key.
-            wallBracingProblem.BuildingCode = new BuildingCode(BuildingCodeKey.CalculatedByVelocity);
+            wallBracingProblem.BuildingCode = new BuildingCode(BuildingCodeKey.IRC_2006);
             return wallBracingProblem;
         }
         #endregion ILegacyFileTransformationService Members
@@ -128,7 +128,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     wallLine.Dimension= wallLineDimension;
                     //From Job node
                     wallLine.SeismicWindDesignCategory = this.getSeismicWindDesignCategoryFromXML(rootNode);
-                    wallLine.BuildingCode= new BuildingCode(BuildingCodeKey.CalculatedByVelocity);
+                    wallLine.BuildingCode= new BuildingCode(BuildingCodeKey.IRC_2006);
                     wallLine.Openings = this.getWallLineOpeningsFromXML(node, wallLineDimension);
                     if (this.hasCalculation(node))
                     {
@@ -172,7 +172,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 // first opening has offset -400, giving Distance 600 and carry 1000. The second
                 // has offset -300, giving Distance 1200 and carry 1500. With CLtoCL the offset is
                 // 0, and the same input gives 1000 and 1800, then 2300 and 2900.
-                var currentWallOpeningLength = wallOpening.Dimension.Key== WallLineDimensionKey.CLtoCL ? 0 : -wallOpening.Length/2;
+                var currentWallOpeningLength = wallOpening.Dimension.Key== WallLineDimensionKey.LeftToRight ? 0 : -wallOpening.Length/2;
                 wallOpening.Distance = wallOpening.Distance + sumOfPreviousAndCurrentWallOpeningLength + currentWallOpeningLength;
                 // The carry is built from the Distance just rewritten. For FullWall it lands on
                 // the opening's centre, and for CLtoCL on its end.

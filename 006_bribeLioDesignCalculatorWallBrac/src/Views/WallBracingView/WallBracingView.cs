@@ -11,7 +11,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Microsoft.Practices.CompositeUI.SmartParts;
 using Microsoft.Practices.ObjectBuilder;
-using Infragistics.Win.UltraWinGrid;
 
 using bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities;
 using bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingProblemEditor;

@@ -338,9 +338,9 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingSo
 
         protected virtual void llblBracingMethods_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e) {
 
-            // For the doubled diagonal method, the image comes from the wall line's alternate
-            // bracing instead of the selected method.
-            if (_SelectedSolution.Method.Key == BracingMethodKey.DoubledDiagonal) {
+            // For the alternate bracing only method, the image comes from the wall line's
+            // alternate bracing instead of the selected method.
+            if (_SelectedSolution.Method.Key == BracingMethodKey.AlternateBracingOnly) {
                 _presenter.ShowImage(_SelectedSolution.BracedWallLine.AlternateBracing);
             }
             else {

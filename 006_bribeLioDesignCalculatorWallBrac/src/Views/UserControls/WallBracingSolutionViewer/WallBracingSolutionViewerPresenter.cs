@@ -92,13 +92,13 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingSo
             // Reads the first solution unconditionally, so the collection must hold at least one;
             // the wall location of that first entry decides the preferred method for the whole
             // list.
-            if (bracingSolutions[0].BracedWallLine.Location.Key == WallLocationKey.Interior)
+            if (bracingSolutions[0].BracedWallLine.Location.Key == WallLocationKey.InteriorWall)
             {
-                bracingMethod = new BracingMethod(BracingMethodKey.BracingIntoGarage);
+                bracingMethod = new BracingMethod(BracingMethodKey.Method5);
             }
             else
             {
-                bracingMethod = new BracingMethod(BracingMethodKey.AllRemainingBraceTypes);
+                bracingMethod = new BracingMethod(BracingMethodKey.Method3);
             }
 
             // Example: for an interior wall line whose list has no BracingIntoGarage solution,

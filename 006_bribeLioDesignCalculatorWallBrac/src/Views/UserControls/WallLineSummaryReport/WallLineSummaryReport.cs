@@ -12,7 +12,6 @@ using bribeLio.DesignCalculator.Infrastructure.Interface.Services;
 using Microsoft.Practices.ObjectBuilder;
 using Microsoft.Practices.CompositeUI;
 using bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities;
-using Infragistics.Win.UltraWinGrid;
 using bribeLio.DesignCalculator.Infrastructure.Interface.BusinessEntities;
 using Microsoft.VisualBasic.PowerPacks.Printing;
 using System.Drawing.Printing;

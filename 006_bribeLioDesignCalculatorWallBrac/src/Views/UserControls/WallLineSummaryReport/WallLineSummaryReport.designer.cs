@@ -2,7 +2,6 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineSumma
 {
     using System.Drawing;
     using System.Windows.Forms;
-    using Infragistics.Win.UltraWinGrid;
     using bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities;
 
     partial class WallLineSummaryReport

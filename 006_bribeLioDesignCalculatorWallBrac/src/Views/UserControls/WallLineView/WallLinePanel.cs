@@ -266,7 +266,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView
 			if ( solution.BracedWallLine.IsContinuouslySheathed )
 			{
 				brush = new HatchBrush( HatchStyle.ForwardDiagonal , Color.DarkBlue , Color.DarkKhaki );
-				BracingMethod  method = new BracingMethod(BracingMethodKey.SHEATHING)
+				BracingMethod  method = new BracingMethod(BracingMethodKey.Method3)
 				{
 					IsContinuouslySheathed = true
 				}; 
