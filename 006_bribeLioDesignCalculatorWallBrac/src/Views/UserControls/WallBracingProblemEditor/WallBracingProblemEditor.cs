@@ -180,7 +180,11 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
             cboSheathing.SelectedItem = wallLine.IsContinuouslySheathed;
             cboVeneer.SelectedItem = wallLine.HasStoneSlashMasonryVeneer;
             cboDimension.SelectedItem = wallLine.Dimension;
-            grdOpenings.DataSource = wallLine.Openings;
+            grdOpenings.Rows.Clear();
+            foreach (BindableWallOpening opening in wallLine.Openings)
+            {
+                grdOpenings.Rows.Add(opening.Distance, opening.Length);
+            }
             _showing = false;
         }
 
@@ -193,12 +197,35 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
             {
                 return;
             }
-            foreach (BindableWallOpening opening in ActiveWallLine.Openings)
+            BindableWallOpeningCollection openings = new BindableWallOpeningCollection();
+            foreach (DataGridViewRow row in grdOpenings.Rows)
             {
-                opening.Dimension = ActiveWallLine.Dimension;
+                if (!row.IsNewRow)
+                {
+                    BindableWallOpening opening = new BindableWallOpening();
+                    opening.Distance = FormattedCell(row.Cells[0]);
+                    opening.Length = FormattedCell(row.Cells[1]);
+                    opening.Dimension = ActiveWallLine.Dimension;
+                    openings.Add(opening);
+                }
             }
+            ActiveWallLine.Openings = openings;
             _presenter.OnProblemChanged(_WallBracingProblem);
             _presenter.UpdateProblem(_WallBracingProblem);
+        }
+
+        /// <summary>
+        /// The cell's length in the presenter's feet format, written back to the cell; null when
+        /// empty.
+        /// </summary>
+        protected string FormattedCell(DataGridViewCell cell)
+        {
+            string text = _presenter.GetFormattedFeet(Convert.ToString(cell.Value));
+            if (!Equals(cell.Value, text))
+            {
+                cell.Value = text;
+            }
+            return text;
         }
 
         #endregion
@@ -215,7 +242,9 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
 
         protected void JobText_Validated(object sender, EventArgs e)
         {
-            if (_WallBracingProblem == null)
+            Job job = _WallBracingProblem == null ? null : _WallBracingProblem.Job;
+            if (job == null || (job.Customer == txtCustomer.Text && job.Project == txtProject.Text && job.City == txtCity.Text
+                && job.County == txtCounty.Text && job.State == txtState.Text))
             {
                 return;
             }
@@ -278,9 +307,10 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
             {
                 return;
             }
-            if (_presenter.CanParse(txtLength.Text))
+            string length = _presenter.CanParse(txtLength.Text) ? _presenter.GetWallLengthFormattedFeet(txtLength.Text) : ActiveWallLine.Length;
+            if (length != ActiveWallLine.Length)
             {
-                ActiveWallLine.Length = _presenter.GetWallLengthFormattedFeet(txtLength.Text);
+                ActiveWallLine.Length = length;
                 ProblemEdited();
             }
             txtLength.Text = ActiveWallLine.Length;
@@ -292,9 +322,11 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
             {
                 return;
             }
-            if (_presenter.CanParse(txtMaxOpeningHeight.Text))
+            string height = _presenter.CanParse(txtMaxOpeningHeight.Text)
+                ? _presenter.GetMaxWallOpeningHeightFormattedFeet(txtMaxOpeningHeight.Text, ActiveWallLine.Height.Value) : ActiveWallLine.MaxOpeningHeight;
+            if (height != ActiveWallLine.MaxOpeningHeight)
             {
-                ActiveWallLine.MaxOpeningHeight = _presenter.GetMaxWallOpeningHeightFormattedFeet(txtMaxOpeningHeight.Text, ActiveWallLine.Height.Value);
+                ActiveWallLine.MaxOpeningHeight = height;
                 ProblemEdited();
             }
             txtMaxOpeningHeight.Text = ActiveWallLine.MaxOpeningHeight;
@@ -332,7 +364,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
         }
 
         /// <summary>
-        /// A cell that is not a length is refused; an empty cell is allowed.
+        /// The openings grid holds text cells, read back into the wall line after each edit. A cell
+        /// that is not a length is refused; an empty cell is allowed.
         /// </summary>
         protected void grdOpenings_CellValidating(object sender, DataGridViewCellValidatingEventArgs e)
         {
@@ -342,12 +375,6 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
 
         protected void grdOpenings_CellEndEdit(object sender, DataGridViewCellEventArgs e)
         {
-            DataGridViewCell cell = grdOpenings.Rows[e.RowIndex].Cells[e.ColumnIndex];
-            string text = Convert.ToString(cell.Value);
-            if (text.Length > 0)
-            {
-                cell.Value = _presenter.GetFormattedFeet(text);
-            }
             ProblemEdited();
         }
 
@@ -445,7 +472,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
             // 
             this.grpJob.Location = new System.Drawing.Point(3, 3);
             this.grpJob.Name = "grpJob";
-            this.grpJob.Size = new System.Drawing.Size(300, 354);
+            this.grpJob.Size = new System.Drawing.Size(260, 306);
             this.grpJob.Text = "Job";
             AddField(this.grpJob, "Customer:", this.txtCustomer, "txtCustomer", 0, new System.EventHandler(this.JobText_Validated));
             AddField(this.grpJob, "Project:", this.txtProject, "txtProject", 1, new System.EventHandler(this.JobText_Validated));
@@ -457,35 +484,35 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
             // 
             // lstWallLines
             // 
-            this.lstWallLines.Location = new System.Drawing.Point(10, 192);
+            this.lstWallLines.Location = new System.Drawing.Point(10, 150);
             this.lstWallLines.Name = "lstWallLines";
-            this.lstWallLines.Size = new System.Drawing.Size(280, 121);
+            this.lstWallLines.Size = new System.Drawing.Size(240, 108);
             this.lstWallLines.SelectedIndexChanged += new System.EventHandler(this.lstWallLines_SelectedIndexChanged);
             this.grpJob.Controls.Add(this.lstWallLines);
             // 
             // btnAddWallLine
             // 
-            this.btnAddWallLine.Location = new System.Drawing.Point(10, 320);
+            this.btnAddWallLine.Location = new System.Drawing.Point(10, 270);
             this.btnAddWallLine.Name = "btnAddWallLine";
-            this.btnAddWallLine.Size = new System.Drawing.Size(135, 25);
+            this.btnAddWallLine.Size = new System.Drawing.Size(115, 25);
             this.btnAddWallLine.Text = "Add Wall Line";
             this.btnAddWallLine.Click += new System.EventHandler(this.btnAddWallLine_Click);
             this.grpJob.Controls.Add(this.btnAddWallLine);
             // 
             // btnRemoveWallLine
             // 
-            this.btnRemoveWallLine.Location = new System.Drawing.Point(155, 320);
+            this.btnRemoveWallLine.Location = new System.Drawing.Point(135, 270);
             this.btnRemoveWallLine.Name = "btnRemoveWallLine";
-            this.btnRemoveWallLine.Size = new System.Drawing.Size(135, 25);
+            this.btnRemoveWallLine.Size = new System.Drawing.Size(115, 25);
             this.btnRemoveWallLine.Text = "Remove Wall Line";
             this.btnRemoveWallLine.Click += new System.EventHandler(this.btnRemoveWallLine_Click);
             this.grpJob.Controls.Add(this.btnRemoveWallLine);
             // 
             // grpWallLine
             // 
-            this.grpWallLine.Location = new System.Drawing.Point(309, 3);
+            this.grpWallLine.Location = new System.Drawing.Point(268, 3);
             this.grpWallLine.Name = "grpWallLine";
-            this.grpWallLine.Size = new System.Drawing.Size(486, 354);
+            this.grpWallLine.Size = new System.Drawing.Size(420, 306);
             this.grpWallLine.Text = "Wall Line";
             AddField(this.grpWallLine, "Name:", this.txtName, "txtName", 0, new System.EventHandler(this.txtName_Validated));
             AddField(this.grpWallLine, "Length:", this.txtLength, "txtLength", 1, new System.EventHandler(this.txtLength_Validated));
@@ -504,42 +531,39 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
             // 
             // lnkAlternateBracingPicture
             // 
-            this.lnkAlternateBracingPicture.Location = new System.Drawing.Point(400, 175);
+            this.lnkAlternateBracingPicture.Location = new System.Drawing.Point(325, 151);
             this.lnkAlternateBracingPicture.Name = "lnkAlternateBracingPicture";
-            this.lnkAlternateBracingPicture.Size = new System.Drawing.Size(80, 20);
+            this.lnkAlternateBracingPicture.Size = new System.Drawing.Size(85, 20);
             this.lnkAlternateBracingPicture.Text = "Picture";
             this.lnkAlternateBracingPicture.LinkClicked += new System.Windows.Forms.LinkLabelLinkClickedEventHandler(this.lnkAlternateBracingPicture_LinkClicked);
             this.grpWallLine.Controls.Add(this.lnkAlternateBracingPicture);
             // 
             // lnkDimensionPicture
             // 
-            this.lnkDimensionPicture.Location = new System.Drawing.Point(400, 256);
+            this.lnkDimensionPicture.Location = new System.Drawing.Point(325, 217);
             this.lnkDimensionPicture.Name = "lnkDimensionPicture";
-            this.lnkDimensionPicture.Size = new System.Drawing.Size(80, 20);
+            this.lnkDimensionPicture.Size = new System.Drawing.Size(85, 20);
             this.lnkDimensionPicture.Text = "Picture";
             this.lnkDimensionPicture.LinkClicked += new System.Windows.Forms.LinkLabelLinkClickedEventHandler(this.lnkDimensionPicture_LinkClicked);
             this.grpWallLine.Controls.Add(this.lnkDimensionPicture);
             // 
             // colDistance
             // 
-            this.colDistance.DataPropertyName = "Distance";
             this.colDistance.HeaderText = "Distance";
             this.colDistance.Name = "colDistance";
             // 
             // colWidth
             // 
-            this.colWidth.DataPropertyName = "Length";
             this.colWidth.HeaderText = "Width";
             this.colWidth.Name = "colWidth";
             // 
             // grdOpenings
             // 
-            this.grdOpenings.AutoGenerateColumns = false;
             this.grdOpenings.Columns.AddRange(new System.Windows.Forms.DataGridViewColumn[] { this.colDistance, this.colWidth });
-            this.grdOpenings.Location = new System.Drawing.Point(10, 282);
+            this.grdOpenings.Location = new System.Drawing.Point(10, 238);
             this.grdOpenings.Name = "grdOpenings";
             this.grdOpenings.RowHeadersWidth = 24;
-            this.grdOpenings.Size = new System.Drawing.Size(466, 64);
+            this.grdOpenings.Size = new System.Drawing.Size(400, 62);
             this.grdOpenings.CellValidating += new System.Windows.Forms.DataGridViewCellValidatingEventHandler(this.grdOpenings_CellValidating);
             this.grdOpenings.CellEndEdit += new System.Windows.Forms.DataGridViewCellEventHandler(this.grdOpenings_CellEndEdit);
             this.grdOpenings.UserDeletedRow += new System.Windows.Forms.DataGridViewRowEventHandler(this.grdOpenings_UserDeletedRow);
@@ -563,14 +587,14 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
         /// </summary>
         private static void AddField(GroupBox group, string caption, Control field, string name, int row, EventHandler validated)
         {
-            int top = 20 + row * 27;
+            int top = 16 + row * 22;
             Label label = new Label();
-            label.Location = new System.Drawing.Point(10, top + 3);
-            label.Size = new System.Drawing.Size(130, 20);
+            label.Location = new System.Drawing.Point(8, top + 3);
+            label.Size = new System.Drawing.Size(group.Width > 400 ? 130 : 100, 20);
             label.Text = caption;
-            field.Location = new System.Drawing.Point(145, top);
+            field.Location = new System.Drawing.Point(group.Width > 400 ? 140 : 110, top);
             field.Name = name;
-            field.Size = new System.Drawing.Size(group.Width > 400 ? 250 : 145, 21);
+            field.Size = new System.Drawing.Size(group.Width > 400 ? 180 : 140, 21);
             ComboBox list = field as ComboBox;
             if (list != null)
             {
