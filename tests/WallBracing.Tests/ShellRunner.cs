@@ -1,10 +1,16 @@
 using System;
+using System.Linq;
 using System.Reflection;
 using System.Runtime.ExceptionServices;
 using System.Windows.Forms;
+using bribeLio.DesignCalculator.Infrastructure.Interface;
 using bribeLio.DesignCalculator.Infrastructure.Shell;
+using bribeLio.DesignCalculator.WallBracing;
 using Microsoft.Practices.CompositeUI;
 using Microsoft.Practices.CompositeUI.WinForms;
+
+// Windows Forms runs one program at a time here: the tests run one after another.
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
 
 namespace WallBracing.Tests
 {
@@ -27,6 +33,11 @@ namespace WallBracing.Tests
             EventHandler idle = null;
             idle = (sender, e) =>
             {
+                // Mono also goes idle while it builds the shell, before the message loop runs it;
+                // the program is ready once the module's main view has made its first problem.
+                if (app.Shell == null || !app.Shell.Visible || !app.RootWorkItem.WorkItems.FindByType<ControlledWorkItem<ModuleController>>()
+                    .Any(module => module.Items["Main Problem"] != null))
+                    return;
                 Application.Idle -= idle;
                 try { whileShown(app.RootWorkItem, app.Shell); }
                 catch (Exception ex) { failure = ex; app.Shell.Dispose(); }

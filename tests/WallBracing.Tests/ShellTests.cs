@@ -1,5 +1,10 @@
 using System;
+using System.IO;
+using System.Linq;
 using System.Windows.Forms;
+using bribeLio.DesignCalculator.Infrastructure.Library;
+using bribeLio.DesignCalculator.WallBracing;
+using bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities;
 using bribeLio.DesignCalculator.Infrastructure.Shell;
 using Microsoft.Practices.CompositeUI;
 using Microsoft.Practices.CompositeUI.EventBroker;
@@ -32,21 +37,39 @@ namespace WallBracing.Tests
                 Assert.Same(shell.MainMenu, root.UIExtensionSites["MainMenu"]);
                 Assert.Equal("WSP/SPF Wall Bracing (IRC 2006)", shell.Text);
                 ShellRunner.Click(shell, "MainMenu.File.Exit");
-                stillOpen = shell.Visible;
+                stillOpen = !shell.IsDisposed && shell.Visible;
             });
             Assert.False(stillOpen);
         }
 
         [Fact]
-        public void AFileGivenAtStartIsHandedToTheModules()
+        public void AJobFileGivenAtStartIsHandedToTheModuleAndOpened()
         {
-            ShellRunner.Run("/tmp/job.d2", (root, shell) =>
+            WallBracingProblem job = new WallBracingProblem(new Job("Ann", "Garage", "Ames", "Story", "IA"),
+                new SeismicWindDesignCategory(SeismicWindDesignCategoryKey.D0orWind_LT_110mph), new BuildingCode(BuildingCodeKey.IRC_2006), new WallLineCollection());
+            job.WallLines.Add(new WallLine { Name = "South", Length = 6096, Height = 2438.4, MaxOpeningHeight = 2032, Openings = new WallOpeningCollection(),
+                Location = new WallLocation(WallLocationKey.ExteriorWall), ConditionSlashStory = new ConditionSlashStory(ConditionSlashStoryKey.OneStory),
+                AlternateBracing = new AlternateBracing(AlternateBracingKey.None), Dimension = new WallLineDimension(WallLineDimensionKey.CenterOfOpenings),
+                SeismicWindDesignCategory = job.SeismicWindDesignCategory, BuildingCode = job.BuildingCode });
+            string path = Path.Combine(Path.GetTempPath(), "garage.d2");
+            new FileService().SaveFile(job, path);
+            try
             {
-                Assert.True((bool)root.Items["LoadingStartupFile"]);
-                Assert.Equal("/tmp/job.d2", root.Items["StartupFile"]);
-                shell.Close();
-            });
+                ShellRunner.Run(path, (root, shell) =>
+                {
+                    Assert.True((bool)root.Items["LoadingStartupFile"]);
+                    Assert.Equal(path, root.Items["StartupFile"]);
+                    Assert.Equal("WSP/SPF Wall Bracing (IRC 2006) - garage.d2", shell.Text);
+                    BindableWallBracingProblem shown = ((IWallBracingProblemEditor)Find(shell, "_WallBracingProblemEditor")).WallBracingProblem;
+                    Assert.Equal("Garage", shown.Job.Project);
+                    Assert.Equal("20' 0\"", shown.WallLines.Single().Length);
+                    shell.Close();
+                });
+            }
+            finally { File.Delete(path); }
         }
+
+        private static Control Find(Control parent, string name) => parent.Controls.Find(name, true).Single();
 
         [Fact]
         public void ClosingPublishesFormClosingToModulesAndASubscriberCanCancelIt()

@@ -1,0 +1,132 @@
+using System;
+using System.Linq;
+using System.Windows.Forms;
+using bribeLio.DesignCalculator.Infrastructure.Shell;
+using bribeLio.DesignCalculator.WallBracing;
+using bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities;
+using bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingProblemEditor;
+using bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingSolutionViewer;
+using bribeLio.DesignCalculator.WallBracing.Views.WallBracingView;
+using bribeLio.DesignCalculator.Infrastructure.Interface;
+using Microsoft.Practices.CompositeUI;
+using Microsoft.Practices.CompositeUI.WinForms;
+using Xunit;
+
+namespace WallBracing.Tests
+{
+    /// <summary>The wall bracing module as the shell loads it from ProfileCatalog.xml.</summary>
+    public class ModuleTests
+    {
+        private static void WithModule(Action<WorkItem, ShellForm> test) => ShellRunner.Run(null, (root, shell) =>
+        {
+            WorkItem module = root.WorkItems.FindByType<ControlledWorkItem<ModuleController>>().Single();
+            test(module, shell);
+            // closes without the save prompt: the main view's presenter leaves the work item
+            module.Items.Remove(module.Items.FindByType<WallBracingViewPresenter>().Single());
+            shell.Close();
+        });
+
+        private static T Find<T>(Control parent, string name) where T : Control => (T)parent.Controls.Find(name, true).Single();
+
+        [Fact]
+        public void TheShellShowsTheWallBracingViewAndTheModulesMenus()
+        {
+            WithModule((module, shell) =>
+            {
+                WallBracingView view = (WallBracingView)module.Items["WallBracingMainView"];
+                Assert.Same(view, ((TabControl)module.Workspaces["MainTabWorkspace"]).SelectedTab.Controls[0]);
+                Assert.IsType<WallBracingProblemEditor>(module.Items["_WallBracingProblemEditor"]);
+                Assert.IsType<WallBracingSolutionViewer>(module.Items["_WallBracingSolutionViewer"]);
+                Assert.Equal(new[] { "MainMenu.File.New", "MainMenu.File.Open", "", "MainMenu.File.Save", "MainMenu.File.SaveAs", "MainMenu.File.Exit" },
+                    ((ToolStripMenuItem)shell.MainMenu.Items["MainMenu.File"]).DropDownItems.Cast<ToolStripItem>().Select(i => i.Name));
+                Assert.Equal(new[] { "MainMenu.File", "MainMenu.Report", "MainMenu.Help" }, shell.MainMenu.Items.Cast<ToolStripItem>().Select(i => i.Name));
+                Assert.Equal(3, ((ToolStripMenuItem)shell.MainMenu.Items["MainMenu.Help"]).DropDownItems.Count);
+            });
+        }
+
+        [Fact]
+        public void LengthsAreFormattedCappedAndRefused()
+        {
+            WithModule((module, shell) =>
+            {
+                WallBracingProblemEditorPresenter editor = module.Items.FindByType<WallBracingProblemEditorPresenter>().Single();
+                Assert.Equal("30' 6\"", editor.GetWallLengthFormattedFeet("30'6"));
+                Assert.Equal("80' 0\"", editor.GetWallLengthFormattedFeet("81'"));
+                Assert.Equal("8' 0\"", editor.GetMaxWallOpeningHeightFormattedFeet("9'", "8'"));
+                Assert.Equal("6' 8\"", editor.GetMaxWallOpeningHeightFormattedFeet("80\"", "8'"));
+                Assert.False(editor.CanParse("thirty feet"));
+            });
+        }
+
+        [Fact]
+        public void WallLinesAreAddedAndRemovedAndOneAlwaysStays()
+        {
+            WithModule((module, shell) =>
+            {
+                WallBracingProblemEditor view = (WallBracingProblemEditor)module.Items["_WallBracingProblemEditor"];
+                WallBracingProblemEditorPresenter editor = module.Items.FindByType<WallBracingProblemEditorPresenter>().Single();
+
+                editor.AddNewWallLine();
+                Assert.Equal(2, view.WallBracingProblem.WallLines.Count);
+                Assert.Same(view.WallBracingProblem.WallLines[1], view.ActiveWallLine);
+
+                editor.RemoveWallLine(view.ActiveWallLine);
+                editor.RemoveWallLine(view.ActiveWallLine);
+                Assert.Single(view.WallBracingProblem.WallLines);
+                Assert.Single(module.Items.Get<WallBracingProblem>("Main Problem").WallLines);
+            });
+        }
+
+        [Fact]
+        public void ShowAllAvailableMethodsCalculatesTheActiveWallLineAndDrawsTheSelectedSolution()
+        {
+            WithModule((module, shell) =>
+            {
+                WallBracingProblemEditor view = (WallBracingProblemEditor)module.Items["_WallBracingProblemEditor"];
+                WallBracingSolutionViewer viewer = (WallBracingSolutionViewer)module.Items["_WallBracingSolutionViewer"];
+                BindableWallLine wall = view.ActiveWallLine;
+                wall.Openings.Add(new BindableWallOpening { Distance = "6' 6\"", Length = "3'", Dimension = wall.Dimension });
+                wall.Openings.Add(new BindableWallOpening { Distance = "12' 6\"", Length = "6'", Dimension = wall.Dimension });
+
+                Find<Button>(viewer, "btnAnalyze").PerformClick();
+
+                Assert.NotNull(wall.Solutions);
+                Assert.Same(wall.Solutions, viewer.BracingSolutions);
+                Assert.Equal("16%", Find<Label>(viewer, "lblBracedWallRequired").Text);
+                Assert.Equal("1 of 5", Find<TextBox>(viewer, "SolutionCursorTextBox").Text);
+                Find<Button>(viewer, "NextMethodSolutionButton").PerformClick();
+                Assert.Equal("2 of 5", Find<TextBox>(viewer, "SolutionCursorTextBox").Text);
+                Assert.Same(wall.SelectedSolution, module.Items.Get<WallBracingProblem>("Main Problem").WallLines[0].SelectedSolution);
+            });
+        }
+
+        [Fact]
+        public void APictureLinkOpensThePictureViewer()
+        {
+            WithModule((module, shell) =>
+            {
+                WallBracingProblemEditorPresenter editor = module.Items.FindByType<WallBracingProblemEditorPresenter>().Single();
+                editor.ShowImage(new AlternateBracing(AlternateBracingKey.IRC_AlternateBracedWallPanels));
+                Form viewer = Application.OpenForms.Cast<Form>().Single(f => f.Name == "PictureViewer");
+                Assert.NotNull(Find<PictureBox>(viewer, "_Picture").Image);
+                viewer.Close();
+            });
+        }
+
+        [Fact]
+        public void ACategoryOffersTheConditionsItAllows()
+        {
+            WithModule((module, shell) =>
+            {
+                WallBracingProblemEditor view = (WallBracingProblemEditor)module.Items["_WallBracingProblemEditor"];
+                WallBracingProblemEditorPresenter editor = module.Items.FindByType<WallBracingProblemEditorPresenter>().Single();
+                ComboBox conditions = Find<ComboBox>(view, "cboCondition");
+
+                editor.PopulateConditionSlashStoryDatasource(new SeismicWindDesignCategory(SeismicWindDesignCategoryKey.D2orWind_LT_110mph));
+                Assert.Contains(conditions.Items.Cast<ConditionSlashStory>(), c => c.Key == ConditionSlashStoryKey.CrippleWalls);
+                editor.PopulateConditionSlashStoryDatasource(new SeismicWindDesignCategory(SeismicWindDesignCategoryKey.CorWind_LT_110mph));
+                Assert.DoesNotContain(conditions.Items.Cast<ConditionSlashStory>(), c => c.Key == ConditionSlashStoryKey.CrippleWalls);
+            });
+        }
+    }
+}
