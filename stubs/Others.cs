@@ -35,7 +35,7 @@ namespace Infragistics.Win.AppStyling
 
 namespace Microsoft.VisualBasic.PowerPacks.Printing
 {
-    /// <summary>Prints, or previews, a picture of a form on one page.</summary>
+    /// <summary>Prints, or previews, a picture of a form as it stands on the screen, on one page.</summary>
     public class PrintForm : Component
     {
         public enum PrintOption { FullWindow, ClientAreaOnly }
@@ -50,15 +50,12 @@ namespace Microsoft.VisualBasic.PowerPacks.Printing
 
         public void Print(Form printForm, PrintOption printFormOption)
         {
-            Rectangle area = new Rectangle(Point.Empty, printForm.Size);
-            if (printFormOption == PrintOption.ClientAreaOnly)
-            {
-                Point client = printForm.PointToScreen(Point.Empty);
-                area = new Rectangle(client.X - printForm.Left, client.Y - printForm.Top, printForm.ClientSize.Width, printForm.ClientSize.Height);
-            }
-            Bitmap window = new Bitmap(printForm.Width, printForm.Height);
-            printForm.DrawToBitmap(window, new Rectangle(Point.Empty, printForm.Size));
-            Bitmap picture = window.Clone(area, window.PixelFormat);
+            Rectangle area = printFormOption == PrintOption.ClientAreaOnly
+                ? new Rectangle(printForm.PointToScreen(Point.Empty), printForm.ClientSize)
+                : printForm.Bounds;
+            Bitmap picture = new Bitmap(area.Width, area.Height);
+            using (Graphics screen = Graphics.FromImage(picture))
+                screen.CopyFromScreen(area.Location, Point.Empty, area.Size);
 
             PrintDocument document = new PrintDocument { PrinterSettings = PrinterSettings };
             document.DefaultPageSettings.Landscape = PrinterSettings.DefaultPageSettings.Landscape;

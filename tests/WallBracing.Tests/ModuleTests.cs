@@ -17,16 +17,27 @@ namespace WallBracing.Tests
     /// <summary>The wall bracing module as the shell loads it from ProfileCatalog.xml.</summary>
     public class ModuleTests
     {
-        private static void WithModule(Action<WorkItem, ShellForm> test) => ShellRunner.Run(null, (root, shell) =>
+        internal static void WithModule(Action<WorkItem, ShellForm> test) => ShellRunner.Run(null, (root, shell) =>
         {
             WorkItem module = root.WorkItems.FindByType<ControlledWorkItem<ModuleController>>().Single();
             test(module, shell);
             // closes without the save prompt: the main view's presenter leaves the work item
-            module.Items.Remove(module.Items.FindByType<WallBracingViewPresenter>().Single());
+            foreach (WallBracingViewPresenter presenter in module.Items.FindByType<WallBracingViewPresenter>())
+                module.Items.Remove(presenter);
             shell.Close();
         });
 
-        private static T Find<T>(Control parent, string name) where T : Control => (T)parent.Controls.Find(name, true).Single();
+        internal static T Find<T>(Control parent, string name) where T : Control => (T)parent.Controls.Find(name, true).Single();
+
+        /// <summary>Puts two openings in the active wall line and asks for its solutions.</summary>
+        internal static BindableWallLine Calculate(WorkItem module)
+        {
+            BindableWallLine wall = ((WallBracingProblemEditor)module.Items["_WallBracingProblemEditor"]).ActiveWallLine;
+            wall.Openings.Add(new BindableWallOpening { Distance = "6' 6\"", Length = "3'", Dimension = wall.Dimension });
+            wall.Openings.Add(new BindableWallOpening { Distance = "12' 6\"", Length = "6'", Dimension = wall.Dimension });
+            Find<Button>((Control)module.Items["_WallBracingSolutionViewer"], "btnAnalyze").PerformClick();
+            return wall;
+        }
 
         [Fact]
         public void TheShellShowsTheWallBracingViewAndTheModulesMenus()
@@ -82,13 +93,8 @@ namespace WallBracing.Tests
         {
             WithModule((module, shell) =>
             {
-                WallBracingProblemEditor view = (WallBracingProblemEditor)module.Items["_WallBracingProblemEditor"];
                 WallBracingSolutionViewer viewer = (WallBracingSolutionViewer)module.Items["_WallBracingSolutionViewer"];
-                BindableWallLine wall = view.ActiveWallLine;
-                wall.Openings.Add(new BindableWallOpening { Distance = "6' 6\"", Length = "3'", Dimension = wall.Dimension });
-                wall.Openings.Add(new BindableWallOpening { Distance = "12' 6\"", Length = "6'", Dimension = wall.Dimension });
-
-                Find<Button>(viewer, "btnAnalyze").PerformClick();
+                BindableWallLine wall = Calculate(module);
 
                 Assert.NotNull(wall.Solutions);
                 Assert.Same(wall.Solutions, viewer.BracingSolutions);

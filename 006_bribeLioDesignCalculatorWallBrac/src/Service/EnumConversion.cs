@@ -4,7 +4,7 @@
  * case. A private switch then maps that enum member to the matching key and wraps it in a new
  * entity. An unknown name makes Enum.Parse throw ArgumentException. A parsed value that no case
  * handles throws a plain Exception, except for alternate bracing, which falls back to
- * Not_Applicable. The class holds no state, so the calls can be made in any order.
+ * None. The class holds no state, so the calls can be made in any order.
  */
 using System;
 using IRCWallBracingCalculator;
@@ -37,8 +37,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             return getBracingMethodFromIRCTypeOfBraceMethod((TypeOfBraceMethod)Enum.Parse(typeof(TypeOfBraceMethod), value, true));
         }
         /// <summary>
-        /// Example: "cl to cl" loses its spaces to become "cltocl", which the case-insensitive
-        /// parse matches to CLToCL and the switch maps to CLtoCL.
+        /// Example: "run ning" loses its spaces to become "running", which the case-insensitive
+        /// parse matches to Running and the switch maps to LeftToRight.
         /// </summary>
         public static WallLineDimension WallLineDimension(string value)
         {
@@ -118,8 +118,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             return new bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities.WallLocation(wallLocationKey);
         }
         /// <summary>
-        /// Maps by the COND number. The calculator's member names differ from the keys for COND_2,
-        /// COND_6 and COND_7, so renaming a member in either enum means editing these cases by
+        /// Maps by name. The calculator's FirstStoryOfTwoStory is the key FirstStoryOfTwoStroy, so
+        /// renaming a member in either enum means editing these cases by
         /// hand.
         /// </summary>
         private static ConditionSlashStory getConditionSlashStoryFromIRCCondition2003(IRCWallBracingCalculator.Condition2003 condition)
@@ -154,8 +154,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             return new ConditionSlashStory( conditionSlashStoryKey);
         }
         /// <summary>
-        /// Only the two let-in brace sizes carry over, and every other parsed value becomes
-        /// Not_Applicable rather than an error.
+        /// Only the shear brace and the IRC alternate panels carry over, and every other parsed
+        /// value becomes None rather than an error.
         /// </summary>
         private static AlternateBracing getAlternateBracingFromIRCBracingMethods(IRCWallBracingCalculator.BracingMethods bracing)
         {

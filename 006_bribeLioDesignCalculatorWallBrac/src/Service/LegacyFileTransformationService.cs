@@ -168,14 +168,14 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             double sumOfPreviousAndCurrentWallOpeningLength = 0;
             foreach (WallOpening wallOpening in wallOpenings)
             {
-                // FullWall trace with widths 800 and 600 and stored distances 1000 and 500. The
+                // CenterOfOpenings trace with widths 800 and 600 and stored distances 1000 and 500. The
                 // first opening has offset -400, giving Distance 600 and carry 1000. The second
-                // has offset -300, giving Distance 1200 and carry 1500. With CLtoCL the offset is
+                // has offset -300, giving Distance 1200 and carry 1500. With LeftToRight the offset is
                 // 0, and the same input gives 1000 and 1800, then 2300 and 2900.
                 var currentWallOpeningLength = wallOpening.Dimension.Key== WallLineDimensionKey.LeftToRight ? 0 : -wallOpening.Length/2;
                 wallOpening.Distance = wallOpening.Distance + sumOfPreviousAndCurrentWallOpeningLength + currentWallOpeningLength;
-                // The carry is built from the Distance just rewritten. For FullWall it lands on
-                // the opening's centre, and for CLtoCL on its end.
+                // The carry is built from the Distance just rewritten. For CenterOfOpenings it lands on
+                // the opening's centre, and for LeftToRight on its end.
                 sumOfPreviousAndCurrentWallOpeningLength = wallOpening.Distance + wallOpening.Length + currentWallOpeningLength;
             }
 

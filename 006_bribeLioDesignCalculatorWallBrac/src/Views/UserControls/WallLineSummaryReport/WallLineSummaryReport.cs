@@ -115,7 +115,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineSumma
                     summary.Name = wall.Name;
                     // The length is passed to the service as text, and the service's converted
                     // result is what the grid shows.
-                    summary.Length = UomService.Convert(wall.Length.ToString(), UOM.Imperial, UOM.Metric);
+                    summary.Length = UomService.Convert(wall.Length.ToString(), UOM.Metric, UOM.Imperial);
                     summary.Location = wall.Location.Value;
                     summary.ConditionStory = wall.ConditionSlashStory.Value;                    
                     summary.BracingRequired = wall.SelectedSolution.BracedWallRequired;
@@ -126,6 +126,9 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineSumma
                 }
             }
             this.WallLineSummaryBindingSource.DataSource = wallLineSummaryCollection;
+            // Mono's grid maps its columns to the rows only when it is bound, so it is bound again.
+            this.dgvWallLineSummary.DataSource = null;
+            this.dgvWallLineSummary.DataSource = this.WallLineSummaryBindingSource;
         }
 
         #region "Events/EventHandlers"
