@@ -5,7 +5,7 @@ using bribeLio.DesignCalculator.Infrastructure.Interface.BusinessEntities;
 using bribeLio.DesignCalculator.Infrastructure.Interface.Services;
 using bribeLio.DesignCalculator.Infrastructure.Library;
 using bribeLio.DesignCalculator.Infrastructure.Library.EntityTranslators;
-using bribeLio.DesignCalculator.WallBracing.EntityTranslators;
+using bribeLio.DesignCalculator.WallBracing;
 using bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities;
 using bribeLio.DesignCalculator.WallBracing.LifeCycles;
 using IRCWallBracingCalculator;
@@ -20,6 +20,12 @@ namespace WallBracing.Tests
         private readonly WorkItem _module;
         private readonly IEntityTranslatorService _translator = new EntityTranslatorService();
 
+        /// <summary>The module controller's own registration of its translators.</summary>
+        public class TranslatorRegistration : ModuleController
+        {
+            public void Register() => RegisterEntityTranslators();
+        }
+
         /// <summary>The services of the root work item and the translators, as the module registers them.</summary>
         public EntityTests()
         {
@@ -27,12 +33,7 @@ namespace WallBracing.Tests
             root.Services.Add<IUnitOfMeasureService>(new UnitOfMeasureService());
             root.Services.Add(_translator);
             _module = root.WorkItems.AddNew<WorkItem>();
-            _translator.RegisterEntityTranslator(_module.Items.AddNew<WallLineTranslator>());
-            _translator.RegisterEntityTranslator(_module.Items.AddNew<WallLineCollectionTranslator>());
-            _translator.RegisterEntityTranslator(_module.Items.AddNew<WallBracingProblemTranslator>());
-            _translator.RegisterEntityTranslator(_module.Items.AddNew<WallHeightTranslator>());
-            _translator.RegisterEntityTranslator(_module.Items.AddNew<CalculatorOpeningsTranslator>());
-            _translator.RegisterEntityTranslator(_module.Items.AddNew<WallOpeningCollectionTranslator>());
+            _module.Items.AddNew<TranslatorRegistration>().Register();
         }
 
         private WallLine NewWallLine(WallLineDimensionKey dimension)
