@@ -32,7 +32,7 @@ namespace Microsoft.Practices.CompositeUI
             UIExtensionSites = new UIExtensionSiteCollection();
         }
 
-        public WorkItem Parent { get; internal set; }
+        internal WorkItem Parent { get; set; }
         public WorkItem RootWorkItem => Parent == null ? this : Parent.RootWorkItem;
         public ManagedObjectCollection<object> Items { get; }
         public ManagedObjectCollection<object> SmartParts { get; }
@@ -187,12 +187,6 @@ namespace Microsoft.Practices.CompositeUI.Collections
         public void Remove(TItem item) => _owner.Forget(item);
 
         public ICollection<T> FindByType<T>() where T : TItem =>
-            _owner.Entries.Select(e => e.Value).Where(_filter).OfType<T>().Distinct(new TypedReferenceComparer<T>()).ToList();
-
-        private sealed class TypedReferenceComparer<T> : IEqualityComparer<T>
-        {
-            public bool Equals(T x, T y) => ReferenceEquals(x, y);
-            public int GetHashCode(T obj) => System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(obj);
-        }
+            _owner.Entries.Select(e => e.Value).Where(_filter).Distinct(ReferenceComparer.Instance).OfType<T>().ToList();
     }
 }

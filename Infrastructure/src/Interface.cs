@@ -108,7 +108,5 @@ namespace bribeLio.DesignCalculator.Infrastructure.Interface.BusinessEntities
         public override bool Equals(object obj) => obj is EnumValue<TKey> other && EqualityComparer<TKey>.Default.Equals(_Key, other._Key);
 
         public override int GetHashCode() => _Key.GetHashCode();
-
-        public override string ToString() => _Value;
     }
 }
