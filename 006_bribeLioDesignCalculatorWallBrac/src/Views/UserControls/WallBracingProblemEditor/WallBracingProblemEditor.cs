@@ -81,8 +81,16 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
             lstWallLines.DataSource = wallBracingProblem.WallLines;
             lstWallLines.DisplayMember = "Name";
             _showing = false;
-            lstWallLines.SelectedIndex = Math.Max(0, currentActiveWallLineIndex);
-            ShowActiveWallLine();
+            // A change of the selection shows the line through its handler.
+            int index = Math.Max(0, currentActiveWallLineIndex);
+            if (lstWallLines.SelectedIndex == index)
+            {
+                ShowActiveWallLine();
+            }
+            else
+            {
+                lstWallLines.SelectedIndex = index;
+            }
             _presenter.UpdateProblem(_WallBracingProblem);
         }
 
