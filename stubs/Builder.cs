@@ -17,7 +17,7 @@ namespace Microsoft.Practices.ObjectBuilder
     [AttributeUsage(AttributeTargets.Method)]
     public class InjectionMethodAttribute : Attribute { }
 
-    [AttributeUsage(AttributeTargets.Property | AttributeTargets.Parameter)]
+    [AttributeUsage(AttributeTargets.Parameter)]
     public class DependencyAttribute : Attribute
     {
         public string Name { get; set; }
@@ -30,8 +30,8 @@ namespace Microsoft.Practices.ObjectBuilder
 namespace Microsoft.Practices.CompositeUI
 {
     /// <summary>
-    /// Builds an object in a work item: constructor choice and parameters, [ServiceDependency],
-    /// [Dependency] and [CreateNew] properties, [InjectionMethod] methods, then command handlers,
+    /// Builds an object in a work item: constructor choice and parameters, [ServiceDependency]
+    /// and [CreateNew] properties, [InjectionMethod] methods, then command handlers,
     /// event publications and subscriptions, and for a control its nested smart parts and
     /// workspaces.
     /// </summary>
@@ -53,8 +53,6 @@ namespace Microsoft.Practices.CompositeUI
             {
                 if (property.IsDefined(typeof(ServiceDependencyAttribute), true))
                     property.SetValue(item, Service(workItem, property.PropertyType, property.Name));
-                else if (property.IsDefined(typeof(DependencyAttribute), true))
-                    property.SetValue(item, Dependency(workItem, property.PropertyType, property.GetCustomAttribute<DependencyAttribute>(true)));
                 else if (property.IsDefined(typeof(CreateNewAttribute), true))
                     property.SetValue(item, BuildUp(workItem, property.PropertyType, null, null, true));
             }

@@ -9,9 +9,9 @@ using Microsoft.Practices.CompositeUI.Commands;
 
 namespace Microsoft.Practices.CompositeUI.EventBroker
 {
-    public enum PublicationScope { Global, WorkItem, Descendants }
+    public enum PublicationScope { Global, WorkItem }
 
-    public enum ThreadOption { Publisher, Background, UserInterface }
+    public enum ThreadOption { Publisher, UserInterface }
 
     [AttributeUsage(AttributeTargets.Event, AllowMultiple = true)]
     public class EventPublicationAttribute : Attribute
@@ -25,9 +25,8 @@ namespace Microsoft.Practices.CompositeUI.EventBroker
     public class EventSubscriptionAttribute : Attribute
     {
         public EventSubscriptionAttribute(string topic) : this(topic, ThreadOption.Publisher) { }
-        public EventSubscriptionAttribute(string topic, ThreadOption threadOption) { Topic = topic; Thread = threadOption; }
+        public EventSubscriptionAttribute(string topic, ThreadOption threadOption) { Topic = topic; }
         public string Topic { get; }
-        public ThreadOption Thread { get; }
     }
 
     internal sealed class EventBrokerService
@@ -46,9 +45,7 @@ namespace Microsoft.Practices.CompositeUI.EventBroker
         {
             foreach (Subscription s in _subscriptions.Where(s => s.Topic == topic).ToList())
             {
-                bool inScope = scope == PublicationScope.Global
-                    || (scope == PublicationScope.WorkItem && s.WorkItem == publisher)
-                    || (scope == PublicationScope.Descendants && s.WorkItem.IsDescendantOf(publisher));
+                bool inScope = scope == PublicationScope.Global || s.WorkItem == publisher;
                 if (inScope && _subscriptions.Contains(s))
                     s.Method.Invoke(s.Target, new[] { sender, e });
             }

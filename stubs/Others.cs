@@ -53,9 +53,12 @@ namespace Microsoft.VisualBasic.PowerPacks.Printing
             Rectangle area = printFormOption == PrintOption.ClientAreaOnly
                 ? new Rectangle(printForm.PointToScreen(Point.Empty), printForm.ClientSize)
                 : printForm.Bounds;
+            // only the part of the form that lies on the screen can be copied; the rest stays blank
             Bitmap picture = new Bitmap(area.Width, area.Height);
-            using (Graphics screen = Graphics.FromImage(picture))
-                screen.CopyFromScreen(area.Location, Point.Empty, area.Size);
+            Rectangle onScreen = Rectangle.Intersect(area, SystemInformation.VirtualScreen);
+            if (!onScreen.IsEmpty)
+                using (Graphics screen = Graphics.FromImage(picture))
+                    screen.CopyFromScreen(onScreen.Location, new Point(onScreen.X - area.X, onScreen.Y - area.Y), onScreen.Size);
 
             PrintDocument document = new PrintDocument { PrinterSettings = PrinterSettings };
             document.DefaultPageSettings.Landscape = PrinterSettings.DefaultPageSettings.Landscape;

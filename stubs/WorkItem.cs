@@ -47,13 +47,6 @@ namespace Microsoft.Practices.CompositeUI
 
         internal void BuiltUp(string id) => OnBuiltUp(id);
 
-        internal bool IsDescendantOf(WorkItem other)
-        {
-            for (WorkItem w = this; w != null; w = w.Parent)
-                if (w == other) return true;
-            return false;
-        }
-
         internal object Find(string id) => Entries.FirstOrDefault(e => e.Key == id).Value;
 
         internal bool Contains(object item) => Entries.Any(e => ReferenceEquals(e.Value, item));

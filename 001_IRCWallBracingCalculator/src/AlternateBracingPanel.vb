@@ -60,7 +60,7 @@ Public Class AlternateBracingPanel
     End Property
     'If the Bracing Method is "-PFH" or "-PF", this property tells the
     'the calculation method whether the panel panel requires tie-down.
-    Friend Property NeedTieDown() As Boolean Implements IAlternateBracingPanel.NeedTieDown
+    Friend Property NeedTieDown() As Boolean
         Get
             Return _needTieDown
         End Get

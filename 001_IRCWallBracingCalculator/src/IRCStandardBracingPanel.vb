@@ -47,7 +47,7 @@ Public Class IRCStandardBracingPanel
         Return _segment.CenterX
     End Function
 
-    Friend Property BracingMethod() As TypeOfBraceMethod Implements IIRCStandardBracingPanel.BracingMethod
+    Friend Property BracingMethod() As TypeOfBraceMethod
         Get
             Return _bracingMethod
         End Get
@@ -58,7 +58,7 @@ Public Class IRCStandardBracingPanel
     'If the Bracing Method is "Type-2" or "Type-3" or "Minimum Panel", this property tells the
     'calculation method whether the panel requires tie-down.
 
-    Friend Property NeedTieDown() As Boolean Implements IIRCStandardBracingPanel.NeedTieDown
+    Friend Property NeedTieDown() As Boolean
         Get
             Return _needTieDown
         End Get

@@ -118,14 +118,11 @@ End Interface
 Public Interface IAlternateBracingPanel
     Inherits ISegment
     Property BracingMethod() As BracingMethods
-    Property NeedTieDown() As Boolean
     ReadOnly Property ProductLabel() As String
 End Interface
 
 Public Interface IIRCStandardBracingPanel
     Inherits ISegment
-    Property BracingMethod() As TypeOfBraceMethod
-    Property NeedTieDown() As Boolean
     Property MethodLabel() As String
 End Interface
 

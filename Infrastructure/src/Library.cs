@@ -64,7 +64,7 @@ namespace bribeLio.DesignCalculator.Infrastructure.Library
             switch (unit)
             {
                 case UOM.INTERNAL: case UOM.MM: case UOM.Millimeter: case UOM.Millimeters: case UOM.Metric: return 'm';
-                case UOM.Inch: case UOM.Inches: case UOM.DecimalInch: case UOM.IMPERIALINCH: return 'i';
+                case UOM.Inch: case UOM.DecimalInch: case UOM.IMPERIALINCH: return 'i';
                 case UOM.Feet: case UOM.DecimalFeet: return 'f';
                 default: return 't';
             }
@@ -254,15 +254,6 @@ namespace bribeLio.DesignCalculator.Infrastructure.Module.EntityLifeCycles
         {
             get { return stateActivityMap; }
             set { stateActivityMap = value; }
-        }
-
-        public LifeCycleState CurrentState => currentState;
-
-        public void Fire(LifeCycleTrigger trigger)
-        {
-            if (!StateTransitionMap.TryGetValue(Tuple.Create(currentState, trigger), out LifeCycleState next))
-                throw new InvalidOperationException(trigger + " is not allowed in the state " + currentState);
-            currentState = next;
         }
 
         public abstract ILifeCycle Copy();

@@ -44,18 +44,14 @@ namespace bribeLio.DesignCalculator.Infrastructure.Interface.BusinessEntities
 
     public interface ILifeCycle
     {
-        LifeCycleState CurrentState { get; }
-
-        /// <summary>Moves to the state the transition map gives for the current state and this trigger.</summary>
-        void Fire(LifeCycleTrigger trigger);
     }
 
     /// <summary>What a life cycle does on entering a state: the event it names.</summary>
     public class LifeCycleActivity
     {
-        public string EventName { get; private set; }
+        private string eventName;
 
-        public void SetEventName(string eventName) { EventName = eventName; }
+        public void SetEventName(string eventName) { this.eventName = eventName; }
     }
 }
 
@@ -71,7 +67,7 @@ namespace bribeLio.DesignCalculator.Infrastructure.Interface.Services
         // millimetres, a number
         INTERNAL, MM, Millimeter, Millimeters, Metric,
         // inches, a number
-        Inch, Inches, DecimalInch, IMPERIALINCH,
+        Inch, DecimalInch, IMPERIALINCH,
         // feet, a number
         Feet, DecimalFeet,
         // feet and inches text, to the sixteenth of an inch

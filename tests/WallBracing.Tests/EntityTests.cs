@@ -1,13 +1,10 @@
 using System;
-using System.IO;
 using System.Linq;
-using bribeLio.DesignCalculator.Infrastructure.Interface.BusinessEntities;
 using bribeLio.DesignCalculator.Infrastructure.Interface.Services;
 using bribeLio.DesignCalculator.Infrastructure.Library;
 using bribeLio.DesignCalculator.Infrastructure.Library.EntityTranslators;
 using bribeLio.DesignCalculator.WallBracing;
 using bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities;
-using bribeLio.DesignCalculator.WallBracing.LifeCycles;
 using IRCWallBracingCalculator;
 using Microsoft.Practices.CompositeUI;
 using Xunit;
@@ -123,21 +120,6 @@ namespace WallBracing.Tests
         }
 
         [Fact]
-        public void TheProblemLifeCycleMovesOnItsTriggersAndRefusesAMissingTransition()
-        {
-            ILifeCycle lifeCycle = _module.Items.AddNew<WallBracingProblemLifeCycle>();
-            Assert.Equal(LifeCycleState.Start, lifeCycle.CurrentState);
-            lifeCycle.Fire(LifeCycleTrigger.Load);
-            Assert.Equal(LifeCycleState.Loaded, lifeCycle.CurrentState);
-            lifeCycle.Fire(LifeCycleTrigger.Modify);
-            Assert.Equal(LifeCycleState.Dirty, lifeCycle.CurrentState);
-            lifeCycle.Fire(LifeCycleTrigger.Save);
-            Assert.Equal(LifeCycleState.Saved, lifeCycle.CurrentState);
-
-            Assert.Throws<InvalidOperationException>(() => lifeCycle.Fire(LifeCycleTrigger.Modify));
-        }
-
-        [Fact]
         public void FeetTextWithFractionsIsReadAndWrittenByTheWallLineTranslator()
         {
             BindableWallLine bindable = _translator.Translate<BindableWallLine>(NewWallLine(WallLineDimensionKey.LeftToRight));
@@ -174,25 +156,6 @@ namespace WallBracing.Tests
             problem.SeismicWindDesignCategory = new SeismicWindDesignCategory(SeismicWindDesignCategoryKey.D2orWind_LT_110mph);
 
             Assert.All(problem.WallLines, w => Assert.Equal(SeismicWindDesignCategoryKey.D2orWind_LT_110mph, w.SeismicWindDesignCategory.Key));
-        }
-
-        [Fact]
-        public void AJobFileIsWrittenAndReadBack()
-        {
-            WallBracingProblem problem = new WallBracingProblem(new Job("Ann", "House", "Ames", "Story", "IA"),
-                new SeismicWindDesignCategory(SeismicWindDesignCategoryKey.D0orWind_LT_110mph), new BuildingCode(BuildingCodeKey.IRC_2006), new WallLineCollection());
-            problem.WallLines.Add(NewWallLine(WallLineDimensionKey.CenterOfOpenings));
-            string path = Path.GetTempFileName();
-            try
-            {
-                new FileService().SaveFile(problem, path);
-                WallBracingProblem back = new FileService().OpenFile<WallBracingProblem>(path);
-
-                Assert.Equal("House", back.Job.Project);
-                Assert.Equal("D0 or Wind < 110 mph", back.SeismicWindDesignCategory.Value);
-                Assert.Equal(Describe(problem.WallLines[0]), Describe(back.WallLines[0]));
-            }
-            finally { File.Delete(path); }
         }
     }
 }

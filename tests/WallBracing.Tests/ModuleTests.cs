@@ -76,6 +76,8 @@ namespace WallBracing.Tests
             {
                 WallBracingProblemEditor view = (WallBracingProblemEditor)module.Items["_WallBracingProblemEditor"];
                 WallBracingProblemEditorPresenter editor = module.Items.FindByType<WallBracingProblemEditorPresenter>().Single();
+                view.WallBracingProblem.SeismicWindDesignCategory = new SeismicWindDesignCategory(SeismicWindDesignCategoryKey.D2orWind_LT_110mph);
+                editor.UpdateProblem(view.WallBracingProblem);
 
                 editor.AddNewWallLine();
                 Assert.Equal(2, view.WallBracingProblem.WallLines.Count);
@@ -84,7 +86,8 @@ namespace WallBracing.Tests
                 editor.RemoveWallLine(view.ActiveWallLine);
                 editor.RemoveWallLine(view.ActiveWallLine);
                 Assert.Single(view.WallBracingProblem.WallLines);
-                Assert.Single(module.Items.Get<WallBracingProblem>("Main Problem").WallLines);
+                WallLine fresh = module.Items.Get<WallBracingProblem>("Main Problem").WallLines.Single();
+                Assert.Equal(SeismicWindDesignCategoryKey.D2orWind_LT_110mph, fresh.SeismicWindDesignCategory.Key);
             });
         }
 
