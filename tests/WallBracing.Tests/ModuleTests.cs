@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using bribeLio.DesignCalculator.Infrastructure.Shell;
 using bribeLio.DesignCalculator.WallBracing;
@@ -88,6 +89,22 @@ namespace WallBracing.Tests
                 Assert.Single(view.WallBracingProblem.WallLines);
                 WallLine fresh = module.Items.Get<WallBracingProblem>("Main Problem").WallLines.Single();
                 Assert.Equal(SeismicWindDesignCategoryKey.D2orWind_LT_110mph, fresh.SeismicWindDesignCategory.Key);
+            });
+        }
+
+        [Fact]
+        public void ARenamedWallLineStaysTheActiveLine()
+        {
+            WithModule((module, shell) =>
+            {
+                WallBracingProblemEditor view = (WallBracingProblemEditor)module.Items["_WallBracingProblemEditor"];
+                module.Items.FindByType<WallBracingProblemEditorPresenter>().Single().AddNewWallLine();
+                BindableWallLine wall = view.ActiveWallLine;
+                TextBox name = Find<TextBox>(view, "txtName");
+                name.Text = "Front";
+                typeof(Control).GetMethod("OnValidated", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(name, new object[] { EventArgs.Empty });
+                Assert.Equal("Front", module.Items.Get<WallBracingProblem>("Main Problem").WallLines[1].Name);
+                Assert.Same(wall, view.ActiveWallLine);
             });
         }
 

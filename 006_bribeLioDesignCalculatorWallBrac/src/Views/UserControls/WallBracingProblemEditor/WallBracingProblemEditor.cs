@@ -303,8 +303,13 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
         {
             if (ActiveWallLine != null && ActiveWallLine.Name != txtName.Text)
             {
+                int index = lstWallLines.SelectedIndex;
                 ActiveWallLine.Name = txtName.Text;
+                // The list shows the new name; the refresh drops its selection, which comes back quietly.
+                _showing = true;
                 ((CurrencyManager)lstWallLines.BindingContext[_WallBracingProblem.WallLines]).Refresh();
+                lstWallLines.SelectedIndex = index;
+                _showing = false;
                 ProblemEdited();
             }
         }
