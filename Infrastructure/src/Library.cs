@@ -146,7 +146,6 @@ namespace bribeLio.DesignCalculator.Infrastructure.Library
         public void AddMenuItem(MenuItemInfo menuItemInfo, WorkItem workItem)
         {
             ToolStripMenuItem item = Add(menuItemInfo, workItem);
-            item.ShortcutKeys = (Keys)menuItemInfo.ShortcutKey;
             item.Image = menuItemInfo.MenuItemImage;
             workItem.Commands[menuItemInfo.CommandName].AddInvoker(item, "Click");
         }
@@ -162,7 +161,8 @@ namespace bribeLio.DesignCalculator.Infrastructure.Library
             if (info.BeforeItem != null) index = siblings.IndexOf(siblings[info.BeforeItem]);
             else if (info.AfterItem != null) index = siblings.IndexOf(siblings[info.AfterItem]) + 1;
 
-            ToolStripMenuItem item = new ToolStripMenuItem(info.Text) { Name = info.Id };
+            // Mono registers a shortcut only when the item goes into the menu with it.
+            ToolStripMenuItem item = new ToolStripMenuItem(info.Text) { Name = info.Id, ShortcutKeys = (Keys)info.ShortcutKey };
             siblings.Insert(index, item);
             if (info.SeparatorBefore)
                 siblings.Insert(index, new ToolStripSeparator());

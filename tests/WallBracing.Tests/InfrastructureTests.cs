@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using bribeLio.DesignCalculator.Infrastructure.Interface.ApplicationExceptions;
 using bribeLio.DesignCalculator.Infrastructure.Interface.BusinessEntities;
@@ -110,6 +111,13 @@ namespace WallBracing.Tests
             Assert.Equal(Keys.Control | Keys.S, save.ShortcutKeys);
             save.PerformClick();
             Assert.Equal(1, handler.Runs);
+            using (Form form = new Form())
+            {
+                form.Controls.Add(menu);
+                object[] key = { Message.Create(form.Handle, 0x100, IntPtr.Zero, IntPtr.Zero), Keys.Control | Keys.S };
+                Assert.True((bool)typeof(Form).GetMethod("ProcessCmdKey", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, key));
+            }
+            Assert.Equal(2, handler.Runs);
         }
     }
 }

@@ -123,6 +123,11 @@ namespace WallBracing.Tests
                 Find<Button>(viewer, "NextMethodSolutionButton").PerformClick();
                 Assert.Equal("2 of 5", Find<TextBox>(viewer, "SolutionCursorTextBox").Text);
                 Assert.Same(wall.SelectedSolution, module.Items.Get<WallBracingProblem>("Main Problem").WallLines[0].SelectedSolution);
+
+                WallBracingProblemEditor editor = (WallBracingProblemEditor)module.Items["_WallBracingProblemEditor"];
+                editor.Refresh(editor.WallBracingProblem, 0);
+                Find<DataGridView>(editor, "grdOpenings").Rows.RemoveAt(0);
+                Assert.Equal("12' 6\"", editor.ActiveWallLine.Openings.Single().Distance);
             });
         }
 

@@ -391,7 +391,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
             ProblemEdited();
         }
 
-        protected void grdOpenings_UserDeletedRow(object sender, DataGridViewRowEventArgs e)
+        protected void grdOpenings_RowsRemoved(object sender, DataGridViewRowsRemovedEventArgs e)
         {
             ProblemEdited();
         }
@@ -579,7 +579,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingPr
             this.grdOpenings.Size = new System.Drawing.Size(400, 62);
             this.grdOpenings.CellValidating += new System.Windows.Forms.DataGridViewCellValidatingEventHandler(this.grdOpenings_CellValidating);
             this.grdOpenings.CellEndEdit += new System.Windows.Forms.DataGridViewCellEventHandler(this.grdOpenings_CellEndEdit);
-            this.grdOpenings.UserDeletedRow += new System.Windows.Forms.DataGridViewRowEventHandler(this.grdOpenings_UserDeletedRow);
+            this.grdOpenings.RowsRemoved += new System.Windows.Forms.DataGridViewRowsRemovedEventHandler(this.grdOpenings_RowsRemoved);
             this.grpWallLine.Controls.Add(this.grdOpenings);
             // 
             // WallBracingProblemEditor
