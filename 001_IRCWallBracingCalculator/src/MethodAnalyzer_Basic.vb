@@ -487,13 +487,18 @@ Partial Friend Class MethodAnalyzer_Basic
 
             ' The right candidate is dropped when its centre is more than the maximum beyond the
             ' start reference point. It is also dropped when the gap from the start wall's EndX to
-            ' its StartX leaves less than one alternatePanelLength of the maximum. Only the right
-            ' candidate is filtered this way.
+            ' its StartX leaves less than one alternatePanelLength of the maximum. The left
+            ' candidate is bounded by the start reference point below.
             If ((rightPanelCenter - centerOfLastBracedWall) > _AnalysisUtilities.GetInteriorMaxiDistance() OrElse _
                   rightDistanceToBracedWall > (_AnalysisUtilities.GetInteriorMaxiDistance() - alternatePanelLength)) Then
                 rightIndex = -1
             End If
 
+        End If
+
+        ' A left candidate at or before the start reference point lies outside the gap.
+        If leftIndex <> -1 AndAlso getCenterOfAlternatePanel(totalWallLength, methodWallSegments(leftIndex)) <= centerOfLastBracedWall Then
+            leftIndex = -1
         End If
 
         If leftIndex = -1 AndAlso rightIndex = -1 Then

@@ -210,11 +210,11 @@ Friend Class MethodAnalyzer_Optimal
 
     End Sub
     ''' <summary>
-    ''' Reads item(0), so the segment must hold at least one sub segment.
+    ''' False for a segment with no sub segments, such as an unuseable one.
     ''' </summary>
     Private Function firstSubsegmentIsAlternatePanel(ByVal segments As OptimumSegments) As Boolean
 
-        If segments.item(0).SubSegmentType = TypeOfSubSegment.AlternatePanel Then
+        If segments.count > 0 AndAlso segments.item(0).SubSegmentType = TypeOfSubSegment.AlternatePanel Then
             Return True
         Else
             Return False
@@ -1116,8 +1116,8 @@ Friend Class MethodAnalyzer_Optimal
 
             ' Each half was packed as far as it would go, so the gap is shorter than two panel
             ' lengths and holds at most one more panel. A gap exactly equal to subSegmentLength
-            ' becomes a remainder, not a panel.
-            If segEndX - segStartX > subSegmentLength Then
+            ' becomes that panel, with no remainder.
+            If segEndX - segStartX >= subSegmentLength Then
                 ' For a segment centred in the left half of the wall, the extra panel sits against
                 ' the left-side panels; otherwise it sits against the right-side panels.
                 If panelCenterLine <= totalWallLength / 2 Then

@@ -42,6 +42,22 @@ Public Class CalculatorTests
         Assert.Equal("Method 3 continuous sheathing, corner framing", method3.CalculationDescription)
     End Sub
 
+    <Fact>
+    Public Sub TheOptimalLayoutFillsAFullPanelGapAndLooksPastUnuseableSegments()
+        ' the 336 segment packs 144-288 and 336-480 from its ends: the 48 left between is a panel
+        Dim method3 = Calculator.getInstance().Calculation(SeismicDesignCateogryAndWindSpeed.CorWind110mph, Condition2003.OneStory,
+            BracingMethods.bribeLioShearBrace, WallLocation.Exterior, 480, 96, 80, False, False,
+            WallLineDimensions.Running, {24}, {120}, 1, 0, 480).IRCWallBracingOutputs(TypeOfBraceMethod.Method3)
+        Assert.Equal("0-48 288-336", Spans(method3.StandardIRCBracingPanels))
+        Assert.Equal(96.0F, method3.ProvidedLength)
+
+        ' 168-174 is too short for any panel; the alternate panel goes to the start of 294-334
+        Dim method2 = Calculator.getInstance().Calculation(SeismicDesignCateogryAndWindSpeed.D2orWind110mph, Condition2003.FirstStoryOfTwoStory,
+            BracingMethods.bribeLioShearBrace, WallLocation.Exterior, 720, 96, 80, False, False,
+            WallLineDimensions.Running, {24, 120, 24}, {144, 6, 40}, 3, 0, 720).IRCWallBracingOutputs(TypeOfBraceMethod.Method2)
+        Assert.Equal("294-306", Spans(method2.AlternateWallBracingPanels))
+    End Sub
+
     <Theory>
     <InlineData(360, 150, 80, 60, 96, WallLineDimensions.Running, 9)>
     <InlineData(360, 96, 100, 60, 96, WallLineDimensions.Running, 4)>
