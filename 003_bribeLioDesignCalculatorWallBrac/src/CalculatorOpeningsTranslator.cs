@@ -52,7 +52,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
         {
             WallOpeningCollection wallOpenings = new WallOpeningCollection();
 
-            for (int i = 0; i < value.OpeningDistances.Length - 1; i++)
+            for (int i = 0; i < value.OpeningDistances.Length; i++)
             {
                 WallOpening opening = new WallOpening();
 

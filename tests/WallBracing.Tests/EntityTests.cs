@@ -100,6 +100,9 @@ namespace WallBracing.Tests
             Assert.Equal(WallLineDimensions.Center, openings.Dimension);
             Assert.Equal(new[] { 36f, 72f }, openings.OpeningWidths);
             Assert.Equal(new[] { 78f, 150f }, openings.OpeningDistances);
+
+            WallOpeningCollection back = _translator.Translate<WallOpeningCollection>(openings);
+            Assert.Equal(new[] { 914.4, 1828.8 }, back.Cast<WallOpening>().Select(o => Math.Round(o.Length, 1)));
         }
 
         [Fact]
