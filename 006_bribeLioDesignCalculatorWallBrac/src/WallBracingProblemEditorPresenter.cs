@@ -291,7 +291,6 @@ namespace bribeLio.DesignCalculator.WallBracing
             if(problem.WallLines.Count == 0)
                 {
                 problem.WallLines.Add(WorkItem.Items.AddNew<WallLine>());
-                problem.WallLines[0].SeismicWindDesignCategory = problem.SeismicWindDesignCategory;
                 }
             // Selection moves to the line before the removed one. Removing index 2 selects index
             // 1; removing index 0 gives -1, which is raised back to 0.

@@ -18,7 +18,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
 
         public override bool Equals(object obj)
         {
-            return ((AlternateBracing) obj).Key == Key;
+            return obj is AlternateBracing && ((AlternateBracing) obj).Key == Key;
         }
 
         public override int GetHashCode()

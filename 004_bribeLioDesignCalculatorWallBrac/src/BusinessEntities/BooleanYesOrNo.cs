@@ -18,7 +18,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
 
         public override bool Equals(object obj)
         {
-            return ((BooleanYesOrNo)obj).Key == Key;
+            return obj is BooleanYesOrNo && ((BooleanYesOrNo)obj).Key == Key;
         }
 
         public override int GetHashCode()

@@ -18,7 +18,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
 
         public override bool Equals(object obj)
         {
-            return ((ConditionSlashStory) obj).Key == Key;
+            return obj is ConditionSlashStory && ((ConditionSlashStory) obj).Key == Key;
         }
 
         public override int GetHashCode()

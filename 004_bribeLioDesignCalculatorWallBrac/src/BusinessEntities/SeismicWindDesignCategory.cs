@@ -21,7 +21,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
 
         public override bool Equals(object obj)
         {
-            return ((SeismicWindDesignCategory) obj).Key == Key;
+            return obj is SeismicWindDesignCategory && ((SeismicWindDesignCategory) obj).Key == Key;
         }
 
         public override int GetHashCode()

@@ -18,7 +18,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
 
         public override bool Equals(object obj)
         {
-            return ((WallHeight) obj).Key == Key;
+            return obj is WallHeight && ((WallHeight) obj).Key == Key;
         }
 
         public override int GetHashCode()

@@ -140,7 +140,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
         [InjectionMethod]
         public void SetDefaults()
         {
-            SeismicWindDesignCategory = new SeismicWindDesignCategory(SeismicWindDesignCategoryKey.CorWind_LT_110mph);
+            SeismicWindDesignCategory = _SeismicWindDesignCategory ?? new SeismicWindDesignCategory(SeismicWindDesignCategoryKey.CorWind_LT_110mph);
             AlternateBracing = new AlternateBracing(AlternateBracingKey.bribeLioShearBrace);
             ConditionSlashStory = new ConditionSlashStory(ConditionSlashStoryKey.OneStory);
             Openings = new WallOpeningCollection();

@@ -18,7 +18,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
 
         public override bool Equals(object obj)
         {
-            return ((WallLineDimension)obj).Key == Key;
+            return obj is WallLineDimension && ((WallLineDimension)obj).Key == Key;
         }
 
         public override int GetHashCode()

@@ -18,7 +18,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
 
         public override bool Equals(object obj)
         {
-            return ((WallLocation)obj).Key == Key;
+            return obj is WallLocation && ((WallLocation)obj).Key == Key;
         }
 
         public override int GetHashCode()
