@@ -61,6 +61,7 @@ namespace bribeLio.DesignCalculator.WallBracing.LifeCycles
             this.StateTransitionMap.Add(LifeCycleState.Dirty, LifeCycleTrigger.Save, LifeCycleState.Saved);
             this.StateTransitionMap.Add(LifeCycleState.Dirty, LifeCycleTrigger.Destroy, LifeCycleState.Destroyed);
             this.StateTransitionMap.Add(LifeCycleState.Saved, LifeCycleTrigger.Load, LifeCycleState.Loaded);
+            this.StateTransitionMap.Add(LifeCycleState.Saved, LifeCycleTrigger.Modify, LifeCycleState.Dirty);
             this.StateTransitionMap.Add(LifeCycleState.Saved, LifeCycleTrigger.Destroy, LifeCycleState.Destroyed);
         }
 
