@@ -132,6 +132,25 @@ namespace WallBracing.Tests
         }
 
         [Fact]
+        public void ShiftedLayoutsReachTheMiddleOfALongWallAndStepByTheMethodsPanel()
+        {
+            WithModule((module, shell) =>
+            {
+                BindableWallLine wall = ((WallBracingProblemEditor)module.Items["_WallBracingProblemEditor"]).ActiveWallLine;
+                wall.Length = "50'";
+                Find<Button>((Control)module.Items["_WallBracingSolutionViewer"], "btnAnalyze").PerformClick();
+
+                // panels as start+length in inches, one layout per solution of the method
+                string Layouts(BracingMethodKey key) => string.Join(" | ", wall.Solutions.Cast<WallBracingSolution>().Where(s => s.Method.Key == key)
+                    .Select(s => string.Join(",", s.BracedWallLine.Bracings.Cast<Bracing>().Select(b => Math.Round(b.Distance / 25.4) + "+" + Math.Round(b.Length / 25.4)))));
+                Assert.Contains("144+96,456+96", Layouts(BracingMethodKey.Method2));
+                // Method 1 steps by its 55.4" panel (8' / tan 60 degrees)
+                Assert.Equal("0+56,224+56,488+56 | 56+56,320+56,544+56 | 56+56,320+56,488+56 | 112+56,376+56,544+56 | 112+56,376+56,488+56 | 0+56,224+56,320+56,544+56",
+                    Layouts(BracingMethodKey.Method1));
+            });
+        }
+
+        [Fact]
         public void APictureLinkOpensThePictureViewer()
         {
             WithModule((module, shell) =>

@@ -83,9 +83,10 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // points are matched against in GetSolutionsByMethod.
             double wallLength = Convert.ToDouble(_UOM_Service.Convert(wall.Length.ToString(), UOM.Millimeter, UOM.Inch));
 
-            // Half the wall length in inches, passed on as the midpoint that bounds how far
-            // shifted start and end points may move.
-            double midPoint = wallLength / 2;
+            // Half the wall length in millimeters, like the panel lengths and wall length it is
+            // compared with, passed on as the midpoint that bounds how far shifted start and end
+            // points may move.
+            double midPoint = wall.Length / 2;
 
             WallBracingSolutionCollection retrunSolutionSet = new WallBracingSolutionCollection();
             WallBracingSolution defaultWallBracingSolution;
@@ -945,7 +946,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 minimumLength = Convert.ToDouble(_UOM_Service.Convert(8.ToString(),
                 UOM.Feet, UOM.Millimeter));
             }
-            else if (method.Key == BracingMethodKey.Method1) { minimumLength = wallHieght * Math.Tan(60); }
+            else if (method.Key == BracingMethodKey.Method1) { minimumLength = wallHieght / Math.Tan(Math.PI / 3); }
             //(Continuously Sheathed (MW or MS or GB)) 
             else if (isContinuouslySheathed)
             {
@@ -1066,9 +1067,9 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
 
         protected WallBracingSolutionCollection removeUnnessaryShearBraces(WallBracingSolution startingSolution, WallBracingSolutionCollection retrunSolutionSet)
         {
-            // Reads the first two characters of the required percentage string, so 37% becomes
-            // 0.37.
-            double precentBracedRequired = Convert.ToDouble(startingSolution.BracedWallRequired.Substring(0, 2)) / 100;
+            // Reads the number before the percent sign of the required percentage string, so 37%
+            // becomes 0.37.
+            double precentBracedRequired = Convert.ToDouble(startingSolution.BracedWallRequired.TrimEnd('%')) / 100;
             // x tracks the index of the current panel so that the matching panel can be removed
             // from the copy.
             int x = 0;
@@ -1169,12 +1170,13 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
 
             // The do-while always records the original start, even if it already lies past the
             // bound; each value is converted from millimeters to inches when added. Example: start
-            // 0, step 1219.2 and bound 2438.4 give 0, 48 and 96 in.
+            // 0, step 1219.2 and bound 2438.4 give 0, 48 and 96 in. A step of -1, the no-value
+            // marker, keeps the original start alone.
             do
             {
                 startingLocations.Add(Convert.ToDouble(_UOM_Service.Convert(RightestStart.ToString(), UOM.Millimeter, UOM.Inch)));
                 RightestStart += panelLength;
-            } while (RightestStart <= leftEndPoint);
+            } while (panelLength > 0 && RightestStart <= leftEndPoint);
             return startingLocations;
         }
 
@@ -1231,13 +1233,14 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 double wallLength = defaultMethodSolution.BracedWallLine.Length;
 
                 // Starts at the wall's full length and steps down by one panel while staying at or
-                // above the lower bound; each value is stored in inches.
+                // above the lower bound and within the wall (a step of -1 keeps the full length
+                // alone); each value is stored in inches.
                 double LeftestStart = wallLength;
                 // Example: a 6096 mm wall with a 3810 mm limit and a 1219.2 mm panel gives a bound
                 // of 3505.2 mm, so the end points are 240, 192 and 144 in.
                 double rightEndPoint = getRightSidePanelLastEndingPoint(wallLength, midPoint, maxDistanceFromWallEndInches, panelLength);
 
-                while (LeftestStart >= rightEndPoint)
+                while (LeftestStart >= rightEndPoint && LeftestStart <= wallLength)
                 {
                     returnList.Add(Convert.ToDouble(_UOM_Service.Convert(LeftestStart.ToString(), UOM.Millimeter, UOM.Inch)));
                     LeftestStart -= panelLength;
