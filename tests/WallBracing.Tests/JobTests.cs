@@ -49,8 +49,33 @@ namespace WallBracing.Tests
                 presenter.SaveProblemToFileAs(null, EventArgs.Empty);
                 Assert.True(File.Exists(path));
                 Assert.Equal("WSP/SPF Wall Bracing (IRC 2006) - " + Path.GetFileName(path), shell.Text);
+
+                // a changed new job, "Save this job?" answered Yes, then the save dialog cancelled: the job stays
+                presenter.CreateNewProblem(null, EventArgs.Empty);
+                presenter.SetProblemChanged(null, null);
+                presenter.Answer = string.Empty;
+                FormClosingEventArgs closing = new FormClosingEventArgs(CloseReason.UserClosing, false);
+                AnswerYes();
+                presenter.FormClosing(null, closing);
+                Assert.True(closing.Cancel);
+                object problem = module.Items["Main Problem"];
+                AnswerYes();
+                presenter.CreateNewProblem(null, EventArgs.Empty);
+                Assert.Same(problem, module.Items["Main Problem"]);
             });
             File.Delete(path);
+        }
+
+        /// <summary>Answers the next message box with its first button, Yes.</summary>
+        private static void AnswerYes()
+        {
+            Timer timer = new Timer { Interval = 100 };
+            timer.Tick += (sender, e) =>
+            {
+                Form box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Modal);
+                if (box != null) { timer.Dispose(); box.AcceptButton.PerformClick(); }
+            };
+            timer.Start();
         }
 
         [Fact]
@@ -85,7 +110,7 @@ namespace WallBracing.Tests
         {
             string path = TempJob();
             File.WriteAllText(path,
-                "<WallBracing><JobInformation JobName=\"Garage\" City=\"Ames\" County=\"Story\" State=\"IA\" Builder=\"Ann\" SDC=\"D0orWind110mph\"><Walls>" +
+                "<?xml version=\"1.0\" encoding=\"utf-8\"?><WallBracing><JobInformation JobName=\"Garage\" City=\"Ames\" County=\"Story\" State=\"IA\" Builder=\"Ann\" SDC=\"D0orWind110mph\"><Walls>" +
                 "<Wall WallLineName=\"North\" TotalWallLength=\"30'\" WallHeight=\"8'\" MaxOpeningHeight=\"6' 8&quot;\" StoneMasonryVeneer=\"False\" " +
                 "ContinuousSheathing=\"False\" WallLocation=\"Exterior\" ConditionStory=\"One Story\" AlternateBracingMethod=\"bribeLio Shear Brace\" " +
                 "WallLineDimensions=\"Running\" CalculationDescription=\"Method 3\" DesignMethod=\"Method 3\">" +

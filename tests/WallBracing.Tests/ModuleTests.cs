@@ -1,4 +1,5 @@
 using System;
+using System.Drawing;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
@@ -7,6 +8,7 @@ using bribeLio.DesignCalculator.WallBracing;
 using bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities;
 using bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingProblemEditor;
 using bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingSolutionViewer;
+using bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView;
 using bribeLio.DesignCalculator.WallBracing.Views.WallBracingView;
 using bribeLio.DesignCalculator.Infrastructure.Interface;
 using Microsoft.Practices.CompositeUI;
@@ -123,6 +125,21 @@ namespace WallBracing.Tests
                 Find<Button>(viewer, "NextMethodSolutionButton").PerformClick();
                 Assert.Equal("2 of 5", Find<TextBox>(viewer, "SolutionCursorTextBox").Text);
                 Assert.Same(wall.SelectedSolution, module.Items.Get<WallBracingProblem>("Main Problem").WallLines[0].SelectedSolution);
+
+                // a panel made bigger after its first paint draws its wall centred: left edge x 11 and right edge x 987 at mid-wall y 177
+                WallLinePanel panel = Find<WallLinePanel>(viewer, "_WallLinePanel");
+                Bitmap Paint()
+                {
+                    Bitmap picture = new Bitmap(1000, 400);
+                    using (Graphics graphics = Graphics.FromImage(picture))
+                        typeof(Control).GetMethod("OnPaint", BindingFlags.NonPublic | BindingFlags.Instance)
+                            .Invoke(panel, new object[] { new PaintEventArgs(graphics, new Rectangle(0, 0, 1000, 400)) });
+                    return picture;
+                }
+                Paint().Dispose();
+                panel.Size = new Size(1000, 400);
+                using (Bitmap picture = Paint())
+                    Assert.Equal(new[] { Color.Black.ToArgb(), Color.Black.ToArgb() }, new[] { picture.GetPixel(11, 177).ToArgb(), picture.GetPixel(987, 177).ToArgb() });
 
                 WallBracingProblemEditor editor = (WallBracingProblemEditor)module.Items["_WallBracingProblemEditor"];
                 editor.Refresh(editor.WallBracingProblem, 0);

@@ -55,7 +55,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // while it loads.
             document.XmlResolver = null;
             document.Load(filepath);
-            XmlNode rootNode = document.FirstChild;
+            XmlNode rootNode = document.DocumentElement;
             WallBracingProblem  wallBracingProblem = new WallBracingProblem();
             // Wall lines are read before the job details, so a bad wall attribute fails the whole
             // load first.

@@ -119,6 +119,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.WallBracingView
             {
                 string startupFile = (string)this.WorkItem.RootWorkItem.Items["StartupFile"];
                 this.OpenFileFromArguments(new object(), new Interface.EventArgs.FileArgumentEventArgs(startupFile));
+                _ProblemFullyQualifiedFilePath = startupFile;
 
                 SetShellTitleWithFileName(startupFile);
             }
@@ -430,8 +431,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.WallBracingView
         }
 
         /// <summary>
-        /// Yes saves through the normal save path, Cancel sets e.Cancel to keep the form open, and
-        /// No or Ignore lets it close.
+        /// Yes saves through the normal save path, and a cancelled save dialog keeps the form open as
+        /// Cancel does; No or Ignore lets it close.
         /// </summary>
         [EventSubscription("FormClosing")]
         public void FormClosing(object sender, FormClosingEventArgs e)
@@ -441,6 +442,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.WallBracingView
             if (result == DialogResult.Yes)
             {
                 SaveProblemToFile(sender, e);
+                e.Cancel = problemChanged;
             }
             else if (result == DialogResult.Cancel)
             {
@@ -467,8 +469,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.WallBracingView
         }
 
         /// <summary>
-        /// Yes saves and then allows the change, Cancel blocks it, and No or Ignore allow it
-        /// without saving.
+        /// Yes saves and then allows the change unless the save dialog was cancelled, Cancel blocks
+        /// it, and No or Ignore allow it without saving.
         /// </summary>
         protected bool isItOkToChangeTheProblem()
         {
@@ -477,7 +479,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.WallBracingView
             if (response == DialogResult.Yes)
             {
                 this.SaveProblemToFile(this, EventArgs.Empty);
-                return true;
+                return !problemChanged;
             }
             else if (response == DialogResult.Cancel)
             {

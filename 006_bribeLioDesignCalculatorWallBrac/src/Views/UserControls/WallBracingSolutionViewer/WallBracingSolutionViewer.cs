@@ -308,6 +308,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingSo
         #region [Event Handlers]
 
         protected override void OnLoad(EventArgs e) {
+            base.OnLoad(e);
             if (_presenter != null)
                 _presenter.OnViewReady();
         }

@@ -135,6 +135,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineSumma
 
         protected override void OnLoad(EventArgs e)
         {
+            base.OnLoad(e);
             // This is the first fill of the report, so the problem must be assigned before the
             // control is shown.
             this._presenter.OnViewReady();

@@ -175,9 +175,9 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView
 
 		protected void invokePaintControl( Graphics graphics )
 		{
-			// The bitmap is made only while no bitmap graphics exist, so it keeps the size the
-			// control had at the first paint.
-			if( controlGraphics == null )
+			// The bitmap is made at the first paint and again whenever the control's size has
+			// changed since, so it always covers the control.
+			if( controlGraphics == null || controlImage.Size != Size )
 			{
 				initBackground();
 			}
@@ -459,13 +459,16 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView
 
 			#region Render
 			/// <summary>
-			/// Returns the same graphics. With no segments or no solution it draws nothing and
-			/// leaves the bitmap as it was.
+			/// Returns the same graphics. With no segments or no solution it only clears the
+			/// bitmap to white, so no earlier drawing stays.
 			/// </summary>
 			public Graphics Render( Graphics graphics, int width, int height, List<WallSegment> segments, WallBracingSolution solution )
 			{
 				if ( segments == null || segments.Count == 0 || solution == null )
+				{
+					graphics.Clear( Color.White );
 					return graphics;
+				}
 
 				//start with unneccessary variable declarations to help with understanding
 				width--;
@@ -501,8 +504,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView
 				Rectangle bottomDrawingArea = new Rectangle( middleDrawingArea.X , 
 					middleDrawingArea.Y + middleDrawingArea.Height + 1, areaWidth, bottomHeight );
 
-				// With the default size the wall rectangle starts at (17,59), and the first tick
-				// point is (17, 104+65/3) = (17,125).
+				// With the default size the wall rectangle starts at (11,65), and the first tick
+				// point is (11, 104+65/3) = (11,125).
 				Point wallStart					= getStartPoint( middleDrawingArea, WALL_HEIGHT, wallWidth );
 				Rectangle wallDrawingArea		= new Rectangle( wallStart, new Size( wallWidth, WALL_HEIGHT ));
 				Point firstMeasurePoint			= new Point( wallDrawingArea.X , ( bottomDrawingArea.Y + ( bottomDrawingArea.Height / 3 ) ));
@@ -1052,16 +1055,16 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView
 
 			#region misc
 			/// <summary>
-			/// X is offset by half the area height less half of Height, and Y by half the area
-			/// width less half of Width. For the default size, area (2,50,769,53) with 22 and 750
-			/// gives X 2+26−11=17 and Y 50+384−375=59.
+			/// Centres a Width by Height box in the area: X is offset by half the area width less
+			/// half of Width, and Y by half the area height less half of Height. For the default
+			/// size, area (2,50,769,53) with 22 and 750 gives X 2+384−375=11 and Y 50+26−11=65.
 			/// </summary>
 			protected Point getStartPoint( Rectangle DrawingArea, int Height, int Width )
 			{
-				int height	= DrawingArea.X+((DrawingArea.Height/2)-(Height/2));
-				int width	= DrawingArea.Y+((DrawingArea.Width/2)-(Width/2));
+				int height	= DrawingArea.Y+((DrawingArea.Height/2)-(Height/2));
+				int width	= DrawingArea.X+((DrawingArea.Width/2)-(Width/2));
 
-				return new Point ( height, width );
+				return new Point ( width, height );
 			}
 
 			/// <summary>
