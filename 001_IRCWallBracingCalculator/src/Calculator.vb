@@ -2,7 +2,7 @@ Public Class Calculator
     Implements ICalculator
     Private _IRCWallBracingOutput(7) As IIRCWallBracingOutput
     Private _EngineeringData As New EngineeringData
-    Const maxiNumberOfMethdods As Integer = 8
+    Const maxiNumberOfMethods As Integer = 8
     ''' <summary>
     ''' Sizes the segment-length array in SetupSegments as 0 to 12, so one wall line can hold at
     ''' most 12 openings.
@@ -162,10 +162,10 @@ Public Class Calculator
 
                         ' -1 from the optimised analyzer means it found no layout; the basic
                         ' result is used instead.
-                        Dim optimalMethodProviedLength As Single = -1
+                        Dim optimalMethodProvidedLength As Single = -1
                         ' Gets the same warning list as the basic analysis, so warnings from both
                         ' analyses accumulate.
-                        optimalMethodProviedLength = optimalMethodAnalyzer.AnalyzeMethod _
+                        optimalMethodProvidedLength = optimalMethodAnalyzer.AnalyzeMethod _
                                 (method, selectedSeismicDesign, selectedWallLocation, selectedStoryCondition,
                                  selectedAlternateBracing, continuouslySheathed, brickVeneerOption,
                                  totalWallLength, wallHeight, numberOfOpenings, iSegments, minimumLengthIRCPanel,
@@ -175,15 +175,15 @@ Public Class Calculator
                                  endLoc)
 
                         'get provide length 
-                        If optimalMethodProviedLength <> -1 Then
+                        If optimalMethodProvidedLength <> -1 Then
                             ' The optimised layout wins when it provides no more length than the
                             ' basic one.
-                            If optimalMethodProviedLength <= providedLength Then
+                            If optimalMethodProvidedLength <= providedLength Then
                                 FillWallBracingOutput(selectedSeismicDesign, selectedWallLocation, totalWallLength,
                                                       brickVeneerOption, continuouslySheathed, methodOutputs, method,
                                                       requiredPercent,
                                                       requiredLength, optimalWallBracingOutput,
-                                                      optimalMethodProviedLength, alternateOnlyFlag)
+                                                      optimalMethodProvidedLength, alternateOnlyFlag)
                             Else
                                 ' Method1 takes the optimised layout even when it provides more
                                 ' length than the basic one. Every other method falls back to the
@@ -193,7 +193,7 @@ Public Class Calculator
                                                           brickVeneerOption, continuouslySheathed, methodOutputs, method,
                                                           requiredPercent,
                                                           requiredLength, optimalWallBracingOutput,
-                                                          optimalMethodProviedLength, alternateOnlyFlag)
+                                                          optimalMethodProvidedLength, alternateOnlyFlag)
                                 Else
                                     FillWallBracingOutput(selectedSeismicDesign, selectedWallLocation, totalWallLength,
                                                           brickVeneerOption, continuouslySheathed, methodOutputs, method,
@@ -295,7 +295,7 @@ Public Class Calculator
                                           ByVal openingWidth() As Single,
                                           ByVal distanceToOpening() As Single) As Single
         Dim segmentIndex As Integer
-        Dim totalWallSegementLength As Single
+        Dim totalWallSegmentLength As Single
         Dim totalOpeningWallLength As Single
         If (numberOfOpenings = 0) Then
             'return totalwallLength
@@ -303,12 +303,12 @@ Public Class Calculator
         Else
             For segmentIndex = 0 To numberOfOpenings - 1
                 totalOpeningWallLength = totalOpeningWallLength + distanceToOpening(segmentIndex)
-                totalWallSegementLength = totalWallSegementLength + openingWidth(segmentIndex)
+                totalWallSegmentLength = totalWallSegmentLength + openingWidth(segmentIndex)
             Next
             ' Running distances are the clear wall before each opening. For example, distances 24
             ' and 36 with widths 30 and 40 give 24+36+30+40 = 130.
             If (wallLineMeasurement = WallLineDimensions.Running) Then
-                CheckLengthOfSegments = totalOpeningWallLength + totalWallSegementLength
+                CheckLengthOfSegments = totalOpeningWallLength + totalWallSegmentLength
             Else
                 ' Centre distances run centre to centre, so their sum is the last opening's
                 ' centre. For example, distances 39 and 71 give a centre of 110, and adding half
@@ -454,20 +454,20 @@ Public Class Calculator
                                       ByVal continuouslySheathed As Boolean,
                                       ByVal selectedWallLocation As WallLocation) _
         As IGWCollection(Of IIRCWallBracingOutput)
-        Dim methodIndex As IGWCollection(Of IIRCWallBracingOutput) = GWCollection(Of IIRCWallBracingOutput).getinstance()
+        Dim methodOutputs As IGWCollection(Of IIRCWallBracingOutput) = GWCollection(Of IIRCWallBracingOutput).getinstance()
         'create instance for outputs
-        For methodcount As Integer = 0 To maxiNumberOfMethdods - 1
-            Dim IRcWallOutput As IIRCWallBracingOutput
-            IRcWallOutput = IRCWallBracingOutput.getinstance
-            IRcWallOutput.SolutionFound = False
-            IRcWallOutput.MethodLabel = _
+        For methodcount As Integer = 0 To maxiNumberOfMethods - 1
+            Dim methodOutput As IIRCWallBracingOutput
+            methodOutput = IRCWallBracingOutput.getinstance
+            methodOutput.SolutionFound = False
+            methodOutput.MethodLabel = _
                 _EngineeringData.GetMethodLabel(CType(methodcount, TypeOfBraceMethod), selectedSeismicDesign,
                                                 brickVeneerOption, continuouslySheathed,
                                                 selectedWallLocation)
-            IRcWallOutput.MethodEnum = CType(methodcount, TypeOfBraceMethod)
-            methodIndex.add(IRcWallOutput)
+            methodOutput.MethodEnum = CType(methodcount, TypeOfBraceMethod)
+            methodOutputs.add(methodOutput)
         Next
-        Return methodIndex
+        Return methodOutputs
     End Function
     Friend Sub UpdateMethodSolution(ByVal totalWallLength As Single,
                                     ByVal requiredPercent As Double,
@@ -575,7 +575,7 @@ Public Class Calculator
                                                 ByVal alternatePanelLength As Integer,
                                                 ByVal SelectedAlternateBracing As BracingMethods) _
         As WallSegments
-        Dim methodWallSegemnts As WallSegments = WallSegments.getInstance()
+        Dim methodWallSegments As WallSegments = WallSegments.getInstance()
         Dim oWallSegment As IWallSegment = WallSegment.getInstance()
         Dim methodWallSegment As IWallSegment = WallSegment.getInstance()
         For Each oWallSegment In inputWallSegments
@@ -600,10 +600,10 @@ Public Class Calculator
                 methodWallSegment.AlternatePanelLength = 1000000000
                 methodWallSegment.AlternateBracingMethod = BracingMethods.None
             End If
-            methodWallSegemnts.add(methodWallSegment)
+            methodWallSegments.add(methodWallSegment)
 
         Next
-        Return methodWallSegemnts
+        Return methodWallSegments
     End Function
     ''' <summary>
     ''' Not continuously sheathed gives 48. Otherwise the result depends on HM, the opening height
@@ -654,8 +654,7 @@ Public Class Calculator
             And oIRCWallBracingOutput.Item(4).SolutionFound = False) Then
                 ' With no warnings, a general message is used; otherwise the warnings are joined.
                 If (warningMessages.Count() = 0) Then
-                    Message =
-                        "The wall layout provided is insufficient to meet IRC braced wall line requirements for the conditions specified. It is possible that revising the geometry to increase clear distances between openings may result in a passing condition."
+                    Message = IRCProblemMessage.NoSolution
                 Else
                     For Each warningMessage As IRCProblemMessage In warningMessages
                         ' Warnings are joined by newlines, with none after the last.
@@ -708,42 +707,42 @@ Public Class Calculator
             methodDesc = "Method 1 - Diagonal let-in bracing"
             methodName = "Method 1"
             UpdateMethodSolution(CType(totalWallLength, Single), requiredPercent, requiredLength, tempWallBracingOutput, providedLength,
-                methodDesc, methodName, (CType(0, TypeOfBraceMethod)), isAlternatePanelOnlyConfig, methodOutputs.Item(0))
+                methodDesc, methodName, TypeOfBraceMethod.Method1, isAlternatePanelOnlyConfig, methodOutputs.Item(0))
         ElseIf methodIndex = 1 Then
             ' One Method2 result fills the Method2, 4, 6, 7 and 8 slots. Each slot gets its own
             ' labels and panel copies from UpdateMethodSolution.
             EngineeringData.GetMethodLabelForMessage(TypeOfBraceMethod.Method2, selectedSeismicDesign, brickVeneerOption,
                 continuouslySheathed, selectedWallLocation, isAlternatePanelOnlyConfig, methodDesc, methodName)
             UpdateMethodSolution(CType(totalWallLength, Single), requiredPercent, requiredLength, tempWallBracingOutput, providedLength,
-                methodDesc, methodName, (CType(1, TypeOfBraceMethod)), isAlternatePanelOnlyConfig, methodOutputs.Item(1))
+                methodDesc, methodName, TypeOfBraceMethod.Method2, isAlternatePanelOnlyConfig, methodOutputs.Item(1))
             EngineeringData.GetMethodLabelForMessage(TypeOfBraceMethod.Method4, selectedSeismicDesign, brickVeneerOption,
                 continuouslySheathed, selectedWallLocation, isAlternatePanelOnlyConfig, methodDesc, methodName)
             UpdateMethodSolution(CType(totalWallLength, Single), requiredPercent, requiredLength, tempWallBracingOutput, providedLength,
-                methodDesc, methodName, (CType(3, TypeOfBraceMethod)), isAlternatePanelOnlyConfig, methodOutputs.Item(3))
+                methodDesc, methodName, TypeOfBraceMethod.Method4, isAlternatePanelOnlyConfig, methodOutputs.Item(3))
             EngineeringData.GetMethodLabelForMessage(TypeOfBraceMethod.Method6, selectedSeismicDesign, brickVeneerOption,
                 continuouslySheathed, selectedWallLocation, isAlternatePanelOnlyConfig, methodDesc, methodName)
             UpdateMethodSolution(CType(totalWallLength, Single), requiredPercent, requiredLength, tempWallBracingOutput, providedLength,
-                methodDesc, methodName, (CType(5, TypeOfBraceMethod)), isAlternatePanelOnlyConfig, methodOutputs.Item(5))
+                methodDesc, methodName, TypeOfBraceMethod.Method6, isAlternatePanelOnlyConfig, methodOutputs.Item(5))
             EngineeringData.GetMethodLabelForMessage(TypeOfBraceMethod.Method7, selectedSeismicDesign, brickVeneerOption,
                 continuouslySheathed, selectedWallLocation, isAlternatePanelOnlyConfig, methodDesc, methodName)
             UpdateMethodSolution(CType(totalWallLength, Single), requiredPercent, requiredLength, tempWallBracingOutput, providedLength,
-                methodDesc, methodName, (CType(6, TypeOfBraceMethod)), isAlternatePanelOnlyConfig, methodOutputs.Item(6))
+                methodDesc, methodName, TypeOfBraceMethod.Method7, isAlternatePanelOnlyConfig, methodOutputs.Item(6))
             EngineeringData.GetMethodLabelForMessage(TypeOfBraceMethod.Method8, selectedSeismicDesign, brickVeneerOption,
                 continuouslySheathed, selectedWallLocation, isAlternatePanelOnlyConfig, methodDesc, methodName)
             UpdateMethodSolution(CType(totalWallLength, Single), requiredPercent, requiredLength, tempWallBracingOutput, providedLength,
-                methodDesc, methodName, (CType(7, TypeOfBraceMethod)), isAlternatePanelOnlyConfig, methodOutputs.Item(7))
+                methodDesc, methodName, TypeOfBraceMethod.Method8, isAlternatePanelOnlyConfig, methodOutputs.Item(7))
         ElseIf methodIndex = 2 Then
             EngineeringData.GetMethodLabelForMessage(TypeOfBraceMethod.Method5, selectedSeismicDesign, brickVeneerOption,
                 continuouslySheathed, selectedWallLocation, isAlternatePanelOnlyConfig, methodDesc, methodName)
             UpdateMethodSolution(CType(totalWallLength, Single), requiredPercent, requiredLength, tempWallBracingOutput, providedLength,
-                methodDesc, methodName, (CType(4, TypeOfBraceMethod)), isAlternatePanelOnlyConfig, methodOutputs.Item(4))
+                methodDesc, methodName, TypeOfBraceMethod.Method5, isAlternatePanelOnlyConfig, methodOutputs.Item(4))
         ElseIf methodIndex = 3 Then
             ' Method3 labels are always looked up with WallLocation.Interior, whatever location
             ' was selected.
             EngineeringData.GetMethodLabelForMessage(TypeOfBraceMethod.Method3, selectedSeismicDesign, brickVeneerOption,
                 continuouslySheathed, WallLocation.Interior, isAlternatePanelOnlyConfig, methodDesc, methodName)
             UpdateMethodSolution(CType(totalWallLength, Single), requiredPercent, requiredLength, tempWallBracingOutput, providedLength,
-                methodDesc, methodName, (CType(2, TypeOfBraceMethod)), isAlternatePanelOnlyConfig, methodOutputs.Item(2))
+                methodDesc, methodName, TypeOfBraceMethod.Method3, isAlternatePanelOnlyConfig, methodOutputs.Item(2))
         End If
 
     End Sub

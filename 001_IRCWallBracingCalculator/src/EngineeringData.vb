@@ -686,12 +686,12 @@ Public Class EngineeringData
                             Return (24)
                         Else
                             ' Every height not listed above, 132 included, gets warning 10.
-                            Dim warning As IRCProblemMessage = New IRCProblemMessage(10, "bribeLio Shear Panel is not available for wall heights of 11 ft. (bribeLio Shear Braces are available in all wall heights)")
+                            Dim warning As IRCProblemMessage = New IRCProblemMessage(10, IRCProblemMessage.bribeLioShearPanelNotAvailableWallHeight)
                             warningMessages.Add(warning)
                             Return (IMPOSSIBLE_PANEL_LENGTH)
                         End If
                     Case Else
-                        Dim warning As IRCProblemMessage = New IRCProblemMessage(11, "The Alternate Bracing Option you have selected does not work with the selected condition/story.")
+                        Dim warning As IRCProblemMessage = New IRCProblemMessage(11, IRCProblemMessage.alternateBracingOptionNotAvailableStoryCondition)
                         warningMessages.Add(warning)
                         Return (IMPOSSIBLE_PANEL_LENGTH)
                 End Select
@@ -699,7 +699,7 @@ Public Class EngineeringData
                 ' The shear brace rejects top of three stories and cripple walls with warning 11;
                 ' all other conditions continue by height.
                 If selectedStoryCondition = Condition2003.TopOfThreeStory OrElse selectedStoryCondition = Condition2003.CrippleWalls Then
-                    Dim warning As IRCProblemMessage = New IRCProblemMessage(11, "The Alternate Bracing Option you have selected does not work with the selected condition/story.")
+                    Dim warning As IRCProblemMessage = New IRCProblemMessage(11, IRCProblemMessage.alternateBracingOptionNotAvailableStoryCondition)
                     warningMessages.Add(warning)
                     Return (IMPOSSIBLE_PANEL_LENGTH)
                 Else
@@ -715,7 +715,7 @@ Public Class EngineeringData
                     ElseIf wallHeight = 120 OrElse wallHeight = 132 OrElse wallHeight = 144 Then
                         Return (18)
                     Else
-                        Dim warning As IRCProblemMessage = New IRCProblemMessage(12, "The Alternate Bracing Option selected is not available.")
+                        Dim warning As IRCProblemMessage = New IRCProblemMessage(12, IRCProblemMessage.alternateBracingOptionNotAvailable)
                         warningMessages.Add(warning)
                         Return (IMPOSSIBLE_PANEL_LENGTH)
                     End If
@@ -739,7 +739,7 @@ Public Class EngineeringData
                         If selectedSeismicDesign = SeismicDesignCateogryAndWindSpeed.AandBorWind100mph OrElse selectedSeismicDesign = SeismicDesignCateogryAndWindSpeed.CorWind110mph Then
                             Return (38)
                         Else
-                            Dim warning As IRCProblemMessage = New IRCProblemMessage(31, "The Alternate Bracing Option you have selected does not work with the selected wall height.")
+                            Dim warning As IRCProblemMessage = New IRCProblemMessage(31, IRCProblemMessage.alternateBracingOptionNotAvailableWallHeight)
                             warningMessages.Add(warning)
                             Return (IMPOSSIBLE_PANEL_LENGTH)
                         End If
@@ -747,17 +747,17 @@ Public Class EngineeringData
                         If selectedSeismicDesign = SeismicDesignCateogryAndWindSpeed.AandBorWind100mph OrElse selectedSeismicDesign = SeismicDesignCateogryAndWindSpeed.CorWind110mph Then
                             Return (42)
                         Else
-                            Dim warning As IRCProblemMessage = New IRCProblemMessage(31, "The Alternate Bracing Option you have selected does not work with the selected wall height.")
+                            Dim warning As IRCProblemMessage = New IRCProblemMessage(31, IRCProblemMessage.alternateBracingOptionNotAvailableWallHeight)
                             warningMessages.Add(warning)
                             Return (IMPOSSIBLE_PANEL_LENGTH)
                         End If
                     Else
-                        Dim warning As IRCProblemMessage = New IRCProblemMessage(12, "The Alternate Bracing Option selected is not available.")
+                        Dim warning As IRCProblemMessage = New IRCProblemMessage(12, IRCProblemMessage.alternateBracingOptionNotAvailable)
                         warningMessages.Add(warning)
                         Return (IMPOSSIBLE_PANEL_LENGTH)
                     End If
                 ElseIf (selectedStoryCondition <> Condition2003.OneStory) AndAlso (selectedStoryCondition <> Condition2003.FirstStoryOfTwoStory) Then
-                    Dim warning As IRCProblemMessage = New IRCProblemMessage(11, "The Alternate Bracing Option you have selected does not work with the selected condition/story.")
+                    Dim warning As IRCProblemMessage = New IRCProblemMessage(11, IRCProblemMessage.alternateBracingOptionNotAvailableStoryCondition)
                     warningMessages.Add(warning)
                     Return (IMPOSSIBLE_PANEL_LENGTH)
                 End If

@@ -19,7 +19,7 @@ Friend Class MethodAnalyzerUtilities
     ''' </summary>
     Friend Sub SetIRCAlterBracedWallBothSidesMessage(ByVal selectedAlternateBracing As BracingMethods, ByVal selectedStoryCondition As Condition2003, ByRef tempWallBracingOutput As IIRCWallBracingOutput) Implements IMethodAnalyzerUtilities.SetIRCAlterBracedWallBothSidesMessage
         If tempWallBracingOutput.AlternateWallBracingPanels.count() > 0 And selectedAlternateBracing = BracingMethods.IRCAlternateBraceWallPanels And selectedStoryCondition = Condition2003.FirstStoryOfTwoStory Then
-            Dim altBraceBothSideMessage As New IRCProblemMessage(102, "IRC Alternate Braced Wall Panels have sheathing applied to both faces.")
+            Dim altBraceBothSideMessage As New IRCProblemMessage(102, IRCProblemMessage.IRCAlterBothSideTheathing)
             tempWallBracingOutput.WarningMessages.Add(altBraceBothSideMessage)
         End If
     End Sub
@@ -29,7 +29,7 @@ Friend Class MethodAnalyzerUtilities
         ' alternate method does not change it.
         If methodIndex = 3 Then
             If continuouslySheathed Then
-                tempWallBracingOutput.WarningMessages.Add(New IRCProblemMessage(103, "Requires exterior corner framing per IRC specifications. Requirements differ between 2006 IRC and 2007 Supplement."))
+                tempWallBracingOutput.WarningMessages.Add(New IRCProblemMessage(103, IRCProblemMessage.RequiredCornerPanels))
                 If selectedAlternateBracingMethod = BracingMethods.None Then
                 End If
             End If
@@ -42,7 +42,7 @@ Friend Class MethodAnalyzerUtilities
         ' a matching first-story panel.
         If tempWallBracingOutput.AlternateWallBracingPanels.count() > 0 And selectedAlternateBracing = BracingMethods.bribeLioShearBrace Then
             If selectedStoryCondition = Condition2003.TopOfTwoStory Or selectedStoryCondition = Condition2003.SecondStoryOfThreeStory Then
-                Dim shearPanelStackMessage As New IRCProblemMessage(104, "bribeLio Shear Brace must stack directly above a first story bribeLio Shear Brace of the same width.")
+                Dim shearPanelStackMessage As New IRCProblemMessage(104, IRCProblemMessage.ShearBraceStack)
                 tempWallBracingOutput.WarningMessages.Add(shearPanelStackMessage)
             End If
         End If
@@ -87,7 +87,7 @@ Friend Class MethodAnalyzerUtilities
                         Exit Sub
                     End If
 
-                    Dim tieDownMessage As New IRCProblemMessage(101, "An 1800 lb. capacity tie-down device or two (2) - 24"" corner panels are required per IRC specifications.")
+                    Dim tieDownMessage As New IRCProblemMessage(101, IRCProblemMessage.TieDownRequiredMethodMessage)
                     tempWallBracingOutput.WarningMessages.Add(tieDownMessage)
 
                 End If
@@ -99,7 +99,7 @@ Friend Class MethodAnalyzerUtilities
         End If
     End Sub
 
-    Friend Sub SetMethodOneOptimationMessage(ByVal methodIndex As Integer, ByRef wallSegments As WallSegments, ByRef tempWallBracingOutput As IIRCWallBracingOutput) Implements IMethodAnalyzerUtilities.SetMethodOneOptimizationMessage
+    Friend Sub SetMethodOneOptimizationMessage(ByVal methodIndex As Integer, ByRef wallSegments As WallSegments, ByRef tempWallBracingOutput As IIRCWallBracingOutput) Implements IMethodAnalyzerUtilities.SetMethodOneOptimizationMessage
         Dim maximumNumberforMethodOptimum As Integer = 0
         Dim isMethodOne As Boolean = False
 
@@ -111,7 +111,7 @@ Friend Class MethodAnalyzerUtilities
         End If
 
         If isMethodOne = True Then
-            Dim byPassCriteria As New IRCProblemMessage(106, "Based on the specific wall line dimensions entered, the software was unable to determine a solution. Please try another bracing method, or refer to IRC requirements for assistance. More information can be found in Wall Bracing Help.")
+            Dim byPassCriteria As New IRCProblemMessage(106, IRCProblemMessage.MethodOneOptimizationMessage)
             tempWallBracingOutput.WarningMessages.Add(byPassCriteria)
             ' The standard panels are removed, so no layout is left beside the warning that says
             ' no solution was found.
@@ -130,40 +130,40 @@ Friend Class MethodAnalyzerUtilities
     Protected Function RightmostIrcPanelPoint(ByVal PanelCollection As IRCStandardBracingPanels) As Single
 
         ' Returns 0 for an empty collection.
-        Dim maxStartPoint As Single = 0
+        Dim maxEndPoint As Single = 0
         For Each Panel As IRCStandardBracingPanel In PanelCollection
-            If Panel.EndX > maxStartPoint Then
-                maxStartPoint = Panel.EndX
+            If Panel.EndX > maxEndPoint Then
+                maxEndPoint = Panel.EndX
             End If
 
         Next
-        Return maxStartPoint
+        Return maxEndPoint
 
     End Function
     Protected Function LeftmostIrcPanelPoint(ByVal PanelCollection As IRCStandardBracingPanels) As Single
         ' The start value 1000000000 is returned unchanged for an empty collection, which puts it
         ' to the right of any real wall point.
-        Dim minEndPoint As Single = 1000000000
+        Dim minStartPoint As Single = 1000000000
         For Each Panel As IRCStandardBracingPanel In PanelCollection
-            If Panel.StartX < minEndPoint Then
-                minEndPoint = Panel.StartX
+            If Panel.StartX < minStartPoint Then
+                minStartPoint = Panel.StartX
             End If
 
         Next
-        Return minEndPoint
+        Return minStartPoint
 
     End Function
     Protected Function RightmostAlternativePanelPoint(ByVal PanelCollection As AlternateBracingPanels) As Single
 
         ' Returns 0 for an empty collection.
-        Dim maxStartPoint As Single = 0
+        Dim maxEndPoint As Single = 0
         For Each Panel As AlternateBracingPanel In PanelCollection
-            If Panel.EndX > maxStartPoint Then
-                maxStartPoint = Panel.EndX
+            If Panel.EndX > maxEndPoint Then
+                maxEndPoint = Panel.EndX
             End If
 
         Next
-        Return maxStartPoint
+        Return maxEndPoint
 
     End Function
     Protected Function LeftmostAlternativePanelPoint(ByVal PanelCollection As AlternateBracingPanels) As Single
@@ -208,23 +208,23 @@ Friend Class MethodAnalyzerUtilities
         End If
     End Function
     Protected Function HasaShortLeftCorner(ByRef WallSegments As WallSegments) As Boolean
-        Const SHORT_CORNER_MAX_IN_FEET As Single = 24
+        Const SHORT_CORNER_MAX_IN_INCHES As Single = 24
         HasaShortLeftCorner = False
         For Each segment As IWallSegment In WallSegments
             ' A single segment ending before 24 is enough. For example, a segment from 0 to 20
             ' marks a short left corner.
-            If segment.EndX < SHORT_CORNER_MAX_IN_FEET Then
+            If segment.EndX < SHORT_CORNER_MAX_IN_INCHES Then
                 Return True
             End If
 
         Next
     End Function
     Protected Function HasaShortRightCorner(ByRef WallSegments As WallSegments, ByVal totalWallLength As Single) As Boolean
-        Const SHORT_CORNER_MAX_IN_FEET As Single = 24
+        Const SHORT_CORNER_MAX_IN_INCHES As Single = 24
         For Each segment As IWallSegment In WallSegments
             ' This checks for a segment starting within 24 of the wall end. For example, with a
             ' total of 200, a segment starting at 180 gives 180 + 24 = 204 > 200.
-            If segment.StartX + SHORT_CORNER_MAX_IN_FEET > totalWallLength Then
+            If segment.StartX + SHORT_CORNER_MAX_IN_INCHES > totalWallLength Then
                 Return True
             End If
 

@@ -75,7 +75,7 @@ Partial Friend Class MethodAnalyzer_Basic
         currentSegment = WallSegment.getInstance()
         nextSegment = WallSegment.getInstance()
 
-        Dim checkSum As Boolean
+        Dim panelAdded As Boolean
 
         ' The loop reads index i + 1, so the collection must hold at least numberOfOpenings + 1
         ' segments.
@@ -112,26 +112,26 @@ Partial Friend Class MethodAnalyzer_Basic
                             BracingLengthWithOpening += 0.5 * MinimumPanelWidth
                         End If
 
-                        checkSum = False
+                        panelAdded = False
                         If (bracingLengthOnGapSegments - BracingLengthWithOpening >= _AnalysisUtilities.GetInteriorMaxiDistance()) Then
                             'alternate bracingPanels can be fit to the gap
                             If currentSegment.WallSegmentType = TypeOfWallSegment.AlternatePanel Then
                                 If Not currentSegment.AlternatePanelApplied Then
                                     CreateAlternateBracingPanelRightEnd(methodWallSegments, i, wallHeight)
-                                    checkSum = True
+                                    panelAdded = True
                                 End If
                             End If
 
                             If nextSegment.WallSegmentType = TypeOfWallSegment.AlternatePanel Then
                                 If Not nextSegment.AlternatePanelApplied Then
                                     CreateAlternateBracingPanelLeftEnd(methodWallSegments, i + 1, wallHeight)
-                                    checkSum = True
+                                    panelAdded = True
                                 End If
                             End If
                         End If
                         ' Processing stops at the first pair where any panel was added, so one
                         ' call fills at most one gap.
-                        If checkSum Then
+                        If panelAdded Then
                             Exit For
                         End If
                     End If
@@ -329,7 +329,7 @@ Partial Friend Class MethodAnalyzer_Basic
                     ' list.
                     If Utilities.isOkAddMessage(19, out_warningMessages) Then
                         out_warningMessages.Add(New IRCProblemMessage(19, _
-                                                         "Distance between two braced wall panels is greater than 25 feet on-center."))
+                                                         IRCProblemMessage.DistanceBetweenBracedWallPanels))
                     End If
 
                     out_okInterDistance = False
@@ -396,11 +396,9 @@ Partial Friend Class MethodAnalyzer_Basic
     End Function
 
     Friend Function getPanelLengthForUnbracedWallLocation(MinimumPanelWidth As Single, bracedWall As IWallSegment) As Double
-        Dim length As Double
         ' The bracedWall argument has no effect. Every IRC panel is treated as MinimumPanelWidth
         ' long for spacing.
-        length = MinimumPanelWidth
-        Return length
+        Return MinimumPanelWidth
     End Function
 
 #End Region
@@ -529,19 +527,19 @@ Partial Friend Class MethodAnalyzer_Basic
     Friend Function getBestWallIndexLeft(targetLocation As Single, methodWallSegments As WallSegments, totalWallLength As Single) As Integer
         Dim indexOfAlternatePanel As Integer
         Dim centerOfAlternatePanel As Single
-        Dim iWallSegmentObject As IWallSegment
+        Dim candidateSegment As IWallSegment
 
 
         ' This scans from the right and returns the last unapplied alternate segment whose panel
         ' centre is at or left of the target. The result is -1 when none exists.
         For indexOfAlternatePanel = methodWallSegments.count() - 1 To 0 Step -1
 
-            iWallSegmentObject = methodWallSegments(indexOfAlternatePanel)
+            candidateSegment = methodWallSegments(indexOfAlternatePanel)
 
-            If iWallSegmentObject.WallSegmentType = TypeOfWallSegment.AlternatePanel _
-            AndAlso iWallSegmentObject.AlternatePanelApplied = False Then
+            If candidateSegment.WallSegmentType = TypeOfWallSegment.AlternatePanel _
+            AndAlso candidateSegment.AlternatePanelApplied = False Then
 
-                centerOfAlternatePanel = getCenterOfAlternatePanel(totalWallLength, iWallSegmentObject)
+                centerOfAlternatePanel = getCenterOfAlternatePanel(totalWallLength, candidateSegment)
 
                 If (targetLocation - centerOfAlternatePanel) >= 0 Then
                     Return indexOfAlternatePanel
@@ -559,18 +557,18 @@ Partial Friend Class MethodAnalyzer_Basic
 
         Dim indexOfAlternatePanel As Integer
         Dim centerOfAlternatePanel As Single
-        Dim iWallSegmentObject As IWallSegment
+        Dim candidateSegment As IWallSegment
 
         ' This scans from the left and returns the first unapplied alternate segment whose panel
         ' centre is at or right of the target. The result is -1 when none exists.
         For indexOfAlternatePanel = 0 To (methodWallSegments.count() - 1)
 
-            iWallSegmentObject = methodWallSegments(indexOfAlternatePanel)
+            candidateSegment = methodWallSegments(indexOfAlternatePanel)
 
-            If iWallSegmentObject.WallSegmentType = TypeOfWallSegment.AlternatePanel _
-            AndAlso iWallSegmentObject.AlternatePanelApplied = False Then
+            If candidateSegment.WallSegmentType = TypeOfWallSegment.AlternatePanel _
+            AndAlso candidateSegment.AlternatePanelApplied = False Then
 
-                centerOfAlternatePanel = getCenterOfAlternatePanel(totalWallLength, iWallSegmentObject)
+                centerOfAlternatePanel = getCenterOfAlternatePanel(totalWallLength, candidateSegment)
 
                 If (centerOfAlternatePanel - targetLocation) >= 0 Then
                     Return indexOfAlternatePanel
@@ -602,87 +600,87 @@ Partial Friend Class MethodAnalyzer_Basic
 
     ' This function creates and alternate bracing panel on the specified location,
     '  it sets the neighbouring segments around the panel
-    Friend Function CreateAlternateBracingPanel(ByRef methodWallSegments As WallSegments, segmentCount As Integer, wallHeight As Double, totalWallLength As Single) As IAlternateBracingPanel
+    Friend Function CreateAlternateBracingPanel(ByRef methodWallSegments As WallSegments, segmentIndex As Integer, wallHeight As Double, totalWallLength As Single) As IAlternateBracingPanel
 
-        Dim objAlternateBracigPanel As IAlternateBracingPanel
+        Dim newAlternatePanel As IAlternateBracingPanel
 
         ' Segments in the left half get the panel at their start, and those in the right half at
         ' their end. A segment centred exactly at mid-wall counts as left.
-        If (methodWallSegments(segmentCount).CenterX <= 0.5 * totalWallLength) Then
-            objAlternateBracigPanel = CreateAlternateBracingPanelLeftEnd(methodWallSegments, segmentCount, wallHeight)
+        If (methodWallSegments(segmentIndex).CenterX <= 0.5 * totalWallLength) Then
+            newAlternatePanel = CreateAlternateBracingPanelLeftEnd(methodWallSegments, segmentIndex, wallHeight)
         Else
-            objAlternateBracigPanel = CreateAlternateBracingPanelRightEnd(methodWallSegments, segmentCount, wallHeight)
+            newAlternatePanel = CreateAlternateBracingPanelRightEnd(methodWallSegments, segmentIndex, wallHeight)
         End If
-        Return objAlternateBracigPanel
+        Return newAlternatePanel
     End Function
 
-    Friend Function CreateAlternateBracingPanelLeftEnd(ByRef methodWallSegments As WallSegments, segmentCount As Integer, wallHeight As Double) As IAlternateBracingPanel
+    Friend Function CreateAlternateBracingPanelLeftEnd(ByRef methodWallSegments As WallSegments, segmentIndex As Integer, wallHeight As Double) As IAlternateBracingPanel
 
-        Dim objAlternateBracigPanel As IAlternateBracingPanel
+        Dim newAlternatePanel As IAlternateBracingPanel
 
         'Initialize the AlternateBracingPanel object.
-        objAlternateBracigPanel = AlternateBracingPanel.getInstance(wallHeight)
+        newAlternatePanel = AlternateBracingPanel.getInstance(wallHeight)
 
-        objAlternateBracigPanel.StartX = methodWallSegments(segmentCount).StartX
-        objAlternateBracigPanel.EndX = methodWallSegments(segmentCount).StartX + methodWallSegments(segmentCount).AlternatePanelLength
-        objAlternateBracigPanel.BracingMethod = methodWallSegments(segmentCount).AlternateBracingMethod
+        newAlternatePanel.StartX = methodWallSegments(segmentIndex).StartX
+        newAlternatePanel.EndX = methodWallSegments(segmentIndex).StartX + methodWallSegments(segmentIndex).AlternatePanelLength
+        newAlternatePanel.BracingMethod = methodWallSegments(segmentIndex).AlternateBracingMethod
 
         'Add the alternate bracing panel to the wall segment.
-        methodWallSegments(segmentCount).AlternateBracingPanels.add(objAlternateBracigPanel)
-        methodWallSegments(segmentCount).AlternatePanelApplied = True
+        methodWallSegments(segmentIndex).AlternateBracingPanels.add(newAlternatePanel)
+        methodWallSegments(segmentIndex).AlternatePanelApplied = True
 
         ' if the end of the segment is beyond the AlternatePanel then use unbraced wall
 
-        Dim segmentLength As Single = methodWallSegments(segmentCount).Length
+        Dim segmentLength As Single = methodWallSegments(segmentIndex).Length
         ' The part of the segment past the panel becomes an unbraced wall. When the segment is no
         ' longer than the panel, no unbraced piece is added.
-        If segmentLength > methodWallSegments(segmentCount).AlternatePanelLength Then
+        If segmentLength > methodWallSegments(segmentIndex).AlternatePanelLength Then
 
             Dim newSeg As ISegment = Segment.getInstance()
 
-            newSeg.StartX = objAlternateBracigPanel.EndX
-            newSeg.EndX = methodWallSegments(segmentCount).EndX
+            newSeg.StartX = newAlternatePanel.EndX
+            newSeg.EndX = methodWallSegments(segmentIndex).EndX
 
-            methodWallSegments(segmentCount).UnbracedWalls.Add(newSeg)
+            methodWallSegments(segmentIndex).UnbracedWalls.Add(newSeg)
 
         End If
 
-        Return objAlternateBracigPanel
+        Return newAlternatePanel
 
     End Function
 
-    Friend Function CreateAlternateBracingPanelRightEnd(ByRef methodWallSegments As WallSegments, segmentCount As Integer, wallHeight As Double) As IAlternateBracingPanel
+    Friend Function CreateAlternateBracingPanelRightEnd(ByRef methodWallSegments As WallSegments, segmentIndex As Integer, wallHeight As Double) As IAlternateBracingPanel
 
-        Dim objAlternateBracigPanel As IAlternateBracingPanel
+        Dim newAlternatePanel As IAlternateBracingPanel
 
         'Initialize the AlternateBracingPanel object.
-        objAlternateBracigPanel = AlternateBracingPanel.getInstance(wallHeight)
+        newAlternatePanel = AlternateBracingPanel.getInstance(wallHeight)
 
         'Fill the alternate bracing panel's properties.
-        objAlternateBracigPanel.EndX = methodWallSegments(segmentCount).EndX
-        objAlternateBracigPanel.StartX = methodWallSegments(segmentCount).EndX - methodWallSegments(segmentCount).AlternatePanelLength
-        objAlternateBracigPanel.BracingMethod = methodWallSegments(segmentCount).AlternateBracingMethod
+        newAlternatePanel.EndX = methodWallSegments(segmentIndex).EndX
+        newAlternatePanel.StartX = methodWallSegments(segmentIndex).EndX - methodWallSegments(segmentIndex).AlternatePanelLength
+        newAlternatePanel.BracingMethod = methodWallSegments(segmentIndex).AlternateBracingMethod
 
         'Add the alternate bracing panel to the wall segment.
-        methodWallSegments(segmentCount).AlternateBracingPanels.add(objAlternateBracigPanel)
-        methodWallSegments(segmentCount).AlternatePanelApplied = True
+        methodWallSegments(segmentIndex).AlternateBracingPanels.add(newAlternatePanel)
+        methodWallSegments(segmentIndex).AlternatePanelApplied = True
 
 
-        Dim segmentLength As Single = methodWallSegments(segmentCount).Length
+        Dim segmentLength As Single = methodWallSegments(segmentIndex).Length
 
         ' The part of the segment before the panel becomes an unbraced wall, but only when the
         ' segment is longer than the panel.
-        If segmentLength > methodWallSegments(segmentCount).AlternatePanelLength Then
+        If segmentLength > methodWallSegments(segmentIndex).AlternatePanelLength Then
 
             Dim newSeg As ISegment = Segment.getInstance()
 
-            newSeg.StartX = methodWallSegments(segmentCount).StartX
-            newSeg.EndX = objAlternateBracigPanel.StartX
+            newSeg.StartX = methodWallSegments(segmentIndex).StartX
+            newSeg.EndX = newAlternatePanel.StartX
 
-            methodWallSegments(segmentCount).UnbracedWalls.Add(newSeg)
+            methodWallSegments(segmentIndex).UnbracedWalls.Add(newSeg)
 
         End If
-        Return objAlternateBracigPanel
+        Return newAlternatePanel
 
     End Function
 
@@ -758,7 +756,7 @@ Partial Friend Class MethodAnalyzer_Basic
         '--Calculate only ircLength
 
         Dim ircPanelLength As Single = 0.0
-        Dim WallseggsizeBasedOnPFL As Single = 0.0
+        Dim providedIrcLength As Single = 0.0
         Dim BracedWallseg As WallSegment
         Dim ircsegment As IIRCStandardBracingPanel
 
@@ -790,9 +788,9 @@ Partial Friend Class MethodAnalyzer_Basic
 
         ' The summed length is scaled by the ratio. For example, segments of 48 and 96 with a
         ' minimum of 48 give 144, and a ratio of 0.5 gives 72.
-        WallseggsizeBasedOnPFL = ircPanelLength * ProvidedLengthRatio
+        providedIrcLength = ircPanelLength * ProvidedLengthRatio
 
-        Return WallseggsizeBasedOnPFL
+        Return providedIrcLength
 
     End Function
 

@@ -63,23 +63,23 @@ Friend Class MethodAnalyzer_Optimal
             Dim EndLocFromRight As Single = endLoc
             Call LocateSegmentsForDisplacementRules(maxiEndDistanceAllowed, CInt(totalWallLength), optimumSubSegments, StartLocFromLeft, EndLocFromRight)
 
-            Dim OptiWallSegment As OptimumWallSegments = OptimumWallSegments.getInstance
-            OptiWallSegment = CreateOptimalWallSegments(optimumSubSegments, methodWallSegments, minimumLengthIRCPanel, wallHeight)
+            Dim optiWallSegments As OptimumWallSegments = OptimumWallSegments.getInstance
+            optiWallSegments = CreateOptimalWallSegments(optimumSubSegments, methodWallSegments, minimumLengthIRCPanel, wallHeight)
 
             Dim IRCProvidedLengthRatio As Single = Me._AnalysisUtilities.getIRCStandardProvidedLengthRatio(selectedWallLocation, methodIndex)
 
             ' With methodIndex 0, only the panels chosen by the spacing rules count. Other methods
             ' first try to fill in more standard panels.
             If methodIndex = 0 Then
-                providedLength = OptiWallSegment.ProvidedLength(IRCProvidedLengthRatio)
+                providedLength = optiWallSegments.ProvidedLength(IRCProvidedLengthRatio)
             Else
-                providedLength = FillRemainedIRCSegments(IRCProvidedLengthRatio, CType(requiredLength, Single), minimumLengthIRCPanel, OptiWallSegment)
+                providedLength = FillRemainedIRCSegments(IRCProvidedLengthRatio, CType(requiredLength, Single), minimumLengthIRCPanel, optiWallSegments)
             End If
 
             ' providedLength is updated by reference as alternate panels are added, so the final
             ' test sees them.
             If providedLength < requiredLength Then
-                Call LocateExtraAlternatePanels(CType(requiredLength, Single), wallHeight, totalWallLength, OptiWallSegment, providedLength)
+                Call LocateExtraAlternatePanels(CType(requiredLength, Single), wallHeight, totalWallLength, optiWallSegments, providedLength)
             Else
                 ' AndAlso binds tighter than OrElse, so the Interior test applies only to the D0,
                 ' D1 and D2 categories. Categories A/B and C go on to the removal step at any wall
@@ -88,15 +88,15 @@ Friend Class MethodAnalyzer_Optimal
                     ' Removal applies only when the wall is not continuously sheathed, the end
                     ' distance limit is positive and the method is not index 0.
                     If continuouslySheathed = False And maxiEndDistanceAllowed > 0 AndAlso methodIndex <> 0 Then
-                        OptiWallSegment.RemoveExtraBracedPanel(providedLength, CType(requiredLength, Single), minimumLengthIRCPanel, maxiEndDistanceAllowed, IRCProvidedLengthRatio, totalWallLength)
+                        optiWallSegments.RemoveExtraBracedPanel(providedLength, CType(requiredLength, Single), minimumLengthIRCPanel, maxiEndDistanceAllowed, IRCProvidedLengthRatio, totalWallLength)
                     End If
                 End If
             End If
 
             ' Regrouping happens before the output is collected from the segments.
-            OptiWallSegment.ReGroupIRCSubSegments(IRCProvidedLengthRatio)
+            optiWallSegments.ReGroupIRCSubSegments(IRCProvidedLengthRatio)
 
-            tempWallBracingOutput = GetTempWallBracingOutput(OptiWallSegment)
+            tempWallBracingOutput = GetTempWallBracingOutput(optiWallSegments)
 
             Call Me._AnalysisUtilities.SetTieDownMessageForMethod(selectedSeismicDesign,
                                                                   selectedWallLocation,
@@ -481,7 +481,7 @@ Friend Class MethodAnalyzer_Optimal
         If upperLimit <= OtherEndPanel.DistanceToMemberLeftEnd Then
             panelAtLocation = subSegments.item(OtherEndPanel.SequentialIndex + 1)
         Else
-            panelAtLocation = getPanelAtTargetLocaionRightWard(upperLimit, subSegments)
+            panelAtLocation = getPanelAtTargetLocationRightWard(upperLimit, subSegments)
         End If
 
         If panelAtLocation.SubSegmentType = TypeOfSubSegment.AlternatePanel AndAlso panelAtLocation.AlternateMust AndAlso EndPanel.CenterX - panelAtLocation.CenterX <= _AnalysisUtilities.GetInteriorMaxiDistance() Then
@@ -494,8 +494,7 @@ Friend Class MethodAnalyzer_Optimal
         If nextPanel Is Nothing Then Return Nothing
 
         If nextPanel Is EndPanel Then
-            Dim nullPanel As IOptimumSegment = Nothing
-            Return nullPanel
+            Return Nothing
         End If
 
         Return nextPanel
@@ -546,7 +545,7 @@ Friend Class MethodAnalyzer_Optimal
     ''' A target exactly on a boundary selects the piece that starts there. Returns Nothing when the
     ''' target lies outside every piece.
     ''' </summary>
-    Friend Function getPanelAtTargetLocaionRightWard(ByVal targetLocation As Single, ByVal subSegments As OptimumSegments) As IOptimumSegment
+    Friend Function getPanelAtTargetLocationRightWard(ByVal targetLocation As Single, ByVal subSegments As OptimumSegments) As IOptimumSegment
         Dim pointedPanel As IOptimumSegment = Nothing
 
         For Each subSegment As IOptimumSegment In subSegments
@@ -582,7 +581,7 @@ Friend Class MethodAnalyzer_Optimal
         If lowerLimit >= OtherEndPanel.DistanceToMemberLeftEnd Then
             panelAtLocation = subSegments.Item(OtherEndPanel.SequentialIndex - 1)
         Else
-            panelAtLocation = getPanelAtTargetLocaionLeftWard(lowerLimit, subSegments)
+            panelAtLocation = getPanelAtTargetLocationLeftWard(lowerLimit, subSegments)
         End If
 
         If panelAtLocation.SubSegmentType = TypeOfSubSegment.AlternatePanel AndAlso panelAtLocation.AlternateMust AndAlso panelAtLocation.CenterX - startPanel.CenterX <= _AnalysisUtilities.GetInteriorMaxiDistance() Then
@@ -596,8 +595,7 @@ Friend Class MethodAnalyzer_Optimal
         If nextPanel Is Nothing Then Return Nothing
 
         If nextPanel Is startPanel Then
-            Dim nullPanel As IOptimumSegment = Nothing
-            Return nullPanel
+            Return Nothing
         End If
 
         Return nextPanel
@@ -650,7 +648,7 @@ Friend Class MethodAnalyzer_Optimal
     ''' A target exactly on a boundary selects the piece that ends there, the opposite of the
     ''' rightward lookup. Returns Nothing when the target lies outside every piece.
     ''' </summary>
-    Friend Function getPanelAtTargetLocaionLeftWard(ByVal targetLocation As Single, ByVal subSegments As OptimumSegments) As IOptimumSegment
+    Friend Function getPanelAtTargetLocationLeftWard(ByVal targetLocation As Single, ByVal subSegments As OptimumSegments) As IOptimumSegment
         Dim pointedPanel As IOptimumSegment = Nothing
 
         For Each subSegment As IOptimumSegment In subSegments
@@ -830,7 +828,7 @@ Friend Class MethodAnalyzer_Optimal
 
         For indexSubSegment As Integer = subSegmentIndex To 0 Step -1
             If subSegments.Item(indexSubSegment).SubSegmentType = TypeOfSubSegment.IRCStandard Then
-                Return CType(subSegments.Item(indexSubSegment).CenterX, Single)
+                Return subSegments.Item(indexSubSegment).CenterX
             End If
         Next indexSubSegment
 
@@ -863,7 +861,7 @@ Friend Class MethodAnalyzer_Optimal
 
         For indexSubSegment As Integer = subSegmentIndex To lastIndex
             If subSegments.Item(indexSubSegment).SubSegmentType = TypeOfSubSegment.IRCStandard Then
-                Return CType(subSegments.Item(indexSubSegment).CenterX, Single)
+                Return subSegments.Item(indexSubSegment).CenterX
             End If
         Next indexSubSegment
         Return subSegments.Item(subSegments.count - 1).EndX
@@ -1090,7 +1088,7 @@ Friend Class MethodAnalyzer_Optimal
         ' half holds floor(130 / 48) = 2 panels, giving 0–96 and 164–260. The 68 gap exceeds 48,
         ' so one more standard panel and a remainder are added: 96–144 and 144–164 when 130 is at
         ' most half the total wall length.
-        numberOfSubSegments = CType(Math.Floor((CType((parentSegEnd - parentSegStart), Single)) / subSegmentLength), Integer)
+        numberOfSubSegments = CType(Math.Floor((parentSegEnd - parentSegStart) / subSegmentLength), Integer)
         panelCenterLine = (parentSegStart + parentSegEnd) / 2
 
         ' A count of exactly 1 places one panel from the bracing start side and leaves the rest as
@@ -1104,9 +1102,9 @@ Friend Class MethodAnalyzer_Optimal
                 End If
 
             ElseIf bracingPanelStart = PanelStartSide.Right Then
-                Dim stratX As Single = DivideSegmentFromRight(totalWallLength, parentSegStart, parentSegEnd, parentSegStart, parentSegEnd, subSegmentLength, InputWallSegmentIndex, subSegments)
-                If stratX > parentSegStart Then
-                    subSegments.add(CreateSubSegmentPanel(totalWallLength, parentSegStart, parentSegEnd, parentSegStart, stratX, TypeOfSubSegment.IRCRemainder, InputWallSegmentIndex))
+                Dim startX As Single = DivideSegmentFromRight(totalWallLength, parentSegStart, parentSegEnd, parentSegStart, parentSegEnd, subSegmentLength, InputWallSegmentIndex, subSegments)
+                If startX > parentSegStart Then
+                    subSegments.add(CreateSubSegmentPanel(totalWallLength, parentSegStart, parentSegEnd, parentSegStart, startX, TypeOfSubSegment.IRCRemainder, InputWallSegmentIndex))
                 End If
             End If
 
@@ -1219,15 +1217,15 @@ Friend Class MethodAnalyzer_Optimal
         Dim recomendedLength As Single
         Dim openingSegment As ISegment
         Dim middleDistance As Single
-        For index1 As Integer = 0 To openingSegments.count - 1
-            openingSegment = openingSegments.Item(index1)
+        For indexOpening As Integer = 0 To openingSegments.count - 1
+            openingSegment = openingSegments.Item(indexOpening)
 
             If openingSegment.Length() > 288 Then
                 OpeningsOK = False
                 Exit For
             Else
-                Dim wallSegmentIndexBefore As Integer = index1
-                Dim wallSegmentIndexAfter As Integer = index1 + 1
+                Dim wallSegmentIndexBefore As Integer = indexOpening
+                Dim wallSegmentIndexAfter As Integer = indexOpening + 1
 
                 middleDistance = GetMiddleDistance(wallSegmentIndexBefore, wallSegmentIndexAfter, openingSegment, minimumLengthIRCPanel, AlternatePanelLength, methodWallSegments)
 
@@ -1359,20 +1357,20 @@ Friend Class MethodAnalyzer_Optimal
         Return False
     End Function
     ''' <summary>
-    ''' Spread across the opening: dI from the segment before, plus the opening length, plus dII
-    ''' from the segment after. dII is 0 when no segment follows. Example: 24 + 200 + 24 = 248.
+    ''' Spread across the opening: distanceBefore from the segment before, plus the opening length, plus distanceAfter
+    ''' from the segment after. distanceAfter is 0 when no segment follows. Example: 24 + 200 + 24 = 248.
     ''' </summary>
     Friend Function GetMiddleDistance(ByVal wallIndexBefore As Integer, ByVal wallIndexAfter As Integer, ByVal opening As ISegment, ByVal minimumLengthIRCPanel As Single, ByVal AlternatePanelLength As Integer, ByVal methodWallSegments As WallSegments) As Single
 
-        Dim dI As Single = methodWallSegments.Item(wallIndexBefore).BracingPanelCenterToRightSegmentEnd(minimumLengthIRCPanel, AlternatePanelLength)
+        Dim distanceBefore As Single = methodWallSegments.Item(wallIndexBefore).BracingPanelCenterToRightSegmentEnd(minimumLengthIRCPanel, AlternatePanelLength)
 
-        Dim dII As Single
+        Dim distanceAfter As Single
         If wallIndexAfter <= methodWallSegments.count - 1 Then
-            dII = methodWallSegments.Item(wallIndexAfter).BracingPanelCenterToLeftSegmentEnd(minimumLengthIRCPanel, AlternatePanelLength)
+            distanceAfter = methodWallSegments.Item(wallIndexAfter).BracingPanelCenterToLeftSegmentEnd(minimumLengthIRCPanel, AlternatePanelLength)
         Else
-            dII = 0
+            distanceAfter = 0
         End If
-        Return dI + dII + opening.Length()
+        Return distanceBefore + distanceAfter + opening.Length()
 
     End Function
 

@@ -219,40 +219,40 @@ Friend Class OptimumWallSegment
     ''' </summary>
     Friend Function reGroupBracedPanel(ByVal subPanels As OptimumSegments) As IRCStandardBracingPanels
         Dim BPanels As IRCStandardBracingPanels = IRCStandardBracingPanels.getInstance
-        Dim bp As IIRCStandardBracingPanel
+        Dim bracingPanel As IIRCStandardBracingPanel
 
         If subPanels.count = 1 Then 'there is only one bracing panel
-            bp = IRCStandardBracingPanel.getInstance
-            bp.StartX = subPanels.item(0).StartX
-            bp.EndX = subPanels.item(0).EndX
-            BPanels.add(bp)
+            bracingPanel = IRCStandardBracingPanel.getInstance
+            bracingPanel.StartX = subPanels.item(0).StartX
+            bracingPanel.EndX = subPanels.item(0).EndX
+            BPanels.add(bracingPanel)
         Else
-            Dim itNext As IOptimumSegment
+            Dim nextSubPanel As IOptimumSegment
             Dim nextStartX As Single = subPanels.item(0).StartX
             Dim nextEndX As Single = subPanels.item(0).EndX
 
             For i As Integer = 1 To subPanels.count - 1
-                itNext = subPanels.item(i)
+                nextSubPanel = subPanels.item(i)
                 ' This is exact Single equality, so ends that differ by rounding stay as separate
                 ' panels.
-                If nextEndX = itNext.StartX Then
+                If nextEndX = nextSubPanel.StartX Then
                     'Combine these panels
-                    nextEndX = itNext.EndX
+                    nextEndX = nextSubPanel.EndX
                 Else
-                    bp = IRCStandardBracingPanel.getInstance
-                    bp.StartX = nextStartX
-                    bp.EndX = nextEndX
-                    BPanels.add(bp)
+                    bracingPanel = IRCStandardBracingPanel.getInstance
+                    bracingPanel.StartX = nextStartX
+                    bracingPanel.EndX = nextEndX
+                    BPanels.add(bracingPanel)
                     nextStartX = subPanels(i).StartX
                     nextEndX = subPanels(i).EndX
                 End If
             Next
             ' The run still open when the loop ends is flushed here; without this step the last
             ' panel would be lost.
-            bp = IRCStandardBracingPanel.getInstance
-            bp.StartX = nextStartX
-            bp.EndX = nextEndX
-            BPanels.add(bp)
+            bracingPanel = IRCStandardBracingPanel.getInstance
+            bracingPanel.StartX = nextStartX
+            bracingPanel.EndX = nextEndX
+            BPanels.add(bracingPanel)
         End If
         Return BPanels
     End Function
@@ -263,38 +263,38 @@ Friend Class OptimumWallSegment
     ''' </summary>
     Friend Function reGroupUnBracedPanel(ByVal subPanels As OptimumSegments) As IGWCollection(Of ISegment)
         Dim unbPanels As IGWCollection(Of ISegment) = GWCollection(Of ISegment).GetInstance
-        Dim unbp As ISegment
+        Dim unbracedWall As ISegment
         If subPanels.count = 1 Then 'there is only one bracing panel
-            unbp = Segment.getInstance
-            unbp.StartX = subPanels.item(0).StartX
-            unbp.EndX = subPanels.item(0).EndX
-            unbPanels.Add(unbp)
+            unbracedWall = Segment.getInstance
+            unbracedWall.StartX = subPanels.item(0).StartX
+            unbracedWall.EndX = subPanels.item(0).EndX
+            unbPanels.Add(unbracedWall)
         Else
             'Mark an unbraced panel for which an unbracedWall needs to be created
-            Dim griSeg As IOptimumSegment
+            Dim nextSubPanel As IOptimumSegment
             Dim nextStartX As Single = subPanels.item(0).StartX
             Dim nextEndX As Single = subPanels.item(0).EndX
 
             For i As Integer = 1 To subPanels.count - 1
-                griSeg = subPanels.item(i)
-                If nextEndX = griSeg.StartX Then
+                nextSubPanel = subPanels.item(i)
+                If nextEndX = nextSubPanel.StartX Then
                     'Combine these panels
-                    nextEndX = griSeg.EndX
+                    nextEndX = nextSubPanel.EndX
                 Else
-                    unbp = Segment.getInstance
-                    unbp.StartX = nextStartX
-                    unbp.EndX = nextEndX
-                    unbPanels.Add(unbp)
+                    unbracedWall = Segment.getInstance
+                    unbracedWall.StartX = nextStartX
+                    unbracedWall.EndX = nextEndX
+                    unbPanels.Add(unbracedWall)
                     'start a new unbracedPanel
                     nextStartX = subPanels.item(i).StartX
                     nextEndX = subPanels.item(i).EndX
                 End If
             Next
             ' Flushes the final open run.
-            unbp = Segment.getInstance
-            unbp.StartX = nextStartX
-            unbp.EndX = nextEndX
-            unbPanels.Add(unbp)
+            unbracedWall = Segment.getInstance
+            unbracedWall.StartX = nextStartX
+            unbracedWall.EndX = nextEndX
+            unbPanels.Add(unbracedWall)
         End If
         Return unbPanels
     End Function

@@ -361,9 +361,9 @@ Public Class OptimumWallSegments
         For i As Integer = 0 To _optiWallSegments.count - 1
             Dim wallSegment As IOptimumWallSegment = _optiWallSegments.item(i)
             If wallSegment.WallSegmentType = TypeOfWallSegment.IRCStandard Then
-                Dim pannel As IOptimumSegment = wallSegment.GetSurroundingPanelLeft()
-                If pannel IsNot Nothing Then
-                    pannel.IRCStandardPanelApplied = True
+                Dim panel As IOptimumSegment = wallSegment.GetSurroundingPanelLeft()
+                If panel IsNot Nothing Then
+                    panel.IRCStandardPanelApplied = True
                     Return True
                 End If
             End If
@@ -379,9 +379,9 @@ Public Class OptimumWallSegments
         For i As Integer = _optiWallSegments.count - 1 To 0 Step -1
             Dim wallSegment As IOptimumWallSegment = _optiWallSegments.item(i)
             If wallSegment.WallSegmentType = TypeOfWallSegment.IRCStandard Then
-                Dim pannel As IOptimumSegment = wallSegment.GetSurroundingPanelRight()
-                If pannel IsNot Nothing Then
-                    pannel.IRCStandardPanelApplied = True
+                Dim panel As IOptimumSegment = wallSegment.GetSurroundingPanelRight()
+                If panel IsNot Nothing Then
+                    panel.IRCStandardPanelApplied = True
                     Return True
                 End If
             End If
@@ -393,9 +393,9 @@ Public Class OptimumWallSegments
         For i As Integer = 0 To _optiWallSegments.count - 1
             Dim wallSegment As IOptimumWallSegment = _optiWallSegments.item(i)
             If wallSegment.WallSegmentType = TypeOfWallSegment.IRCStandard Then
-                Dim pannel As IOptimumSegment = wallSegment.GetAdjacentPanelLeft()
-                If pannel IsNot Nothing Then
-                    pannel.IRCStandardPanelApplied = True
+                Dim panel As IOptimumSegment = wallSegment.GetAdjacentPanelLeft()
+                If panel IsNot Nothing Then
+                    panel.IRCStandardPanelApplied = True
                     Return True
                 End If
             End If
@@ -407,9 +407,9 @@ Public Class OptimumWallSegments
         For i As Integer = _optiWallSegments.count - 1 To 0 Step -1
             Dim wallSegment As IOptimumWallSegment = _optiWallSegments.item(i)
             If wallSegment.WallSegmentType = TypeOfWallSegment.IRCStandard Then
-                Dim pannel As IOptimumSegment = wallSegment.GetAdjacentPanelRight()
-                If pannel IsNot Nothing Then
-                    pannel.IRCStandardPanelApplied = True
+                Dim panel As IOptimumSegment = wallSegment.GetAdjacentPanelRight()
+                If panel IsNot Nothing Then
+                    panel.IRCStandardPanelApplied = True
                     Return True
                 End If
             End If
@@ -421,9 +421,9 @@ Public Class OptimumWallSegments
         For i As Integer = 0 To _optiWallSegments.count - 1
             Dim wallSegment As IOptimumWallSegment = _optiWallSegments.item(i)
             If wallSegment.WallSegmentType = TypeOfWallSegment.IRCStandard Then
-                Dim pannel As IOptimumSegment = wallSegment.GetEndPanelLeft()
-                If pannel IsNot Nothing Then
-                    pannel.IRCStandardPanelApplied = True
+                Dim panel As IOptimumSegment = wallSegment.GetEndPanelLeft()
+                If panel IsNot Nothing Then
+                    panel.IRCStandardPanelApplied = True
                     Return True
                 End If
             End If
@@ -435,9 +435,9 @@ Public Class OptimumWallSegments
         For i As Integer = _optiWallSegments.count - 1 To 0 Step -1
             Dim wallSegment As IOptimumWallSegment = _optiWallSegments.item(i)
             If wallSegment.WallSegmentType = TypeOfWallSegment.IRCStandard Then
-                Dim pannel As IOptimumSegment = wallSegment.GetEndPanelRight()
-                If pannel IsNot Nothing Then
-                    pannel.IRCStandardPanelApplied = True
+                Dim panel As IOptimumSegment = wallSegment.GetEndPanelRight()
+                If panel IsNot Nothing Then
+                    panel.IRCStandardPanelApplied = True
                     Return True
                 End If
             End If

@@ -9,8 +9,7 @@ Public Class Validation
     ''' 20 or 30.
     ''' </summary>
     Private Shared Sub ThrowProblemMessage(ByVal messageID As Integer, ByVal messageText As String)
-        Dim problem As New IRCProblemMessage(messageID, messageText)
-        Throw problem
+        Throw New IRCProblemMessage(messageID, messageText)
     End Sub
 
     Friend Shared Sub ValidateOverLapping(ByVal wallLineMeasurement As WallLineDimensions, ByVal numberOfOpenings As Integer, ByVal WallSegmentLength() As Single)
