@@ -38,7 +38,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
             
             if (bindableOpenings.Count > 0)
             {
-                openings.Dimension = getOpeningDimention(bindableOpenings[0].Dimension);
+                openings.Dimension = getOpeningDimension(bindableOpenings[0].Dimension);
             }
             else
             {
@@ -106,7 +106,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
         /// </summary>
         /// <param name="wallLineDimension"></param>
         /// <returns></returns>
-        protected IRCWallBracingCalculator.WallLineDimensions getOpeningDimention(WallLineDimension wallLineDimension)
+        protected IRCWallBracingCalculator.WallLineDimensions getOpeningDimension(WallLineDimension wallLineDimension)
         {
             if (wallLineDimension.Key == WallLineDimensionKey.CenterOfOpenings)
             {

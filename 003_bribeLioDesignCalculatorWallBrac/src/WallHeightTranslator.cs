@@ -29,7 +29,6 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
         /// </summary>
         protected override double BusinessToService(IEntityTranslatorService service, WallHeight value)
         {
-            double actualHeight;
             string specificHeight = string.Empty;
 
             switch (value.Key)
@@ -51,10 +50,7 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
                     break;
             }
 
-            string convertedHeight = _UomService.Convert(specificHeight, UOM.FeetInches, UOM.INTERNAL);
-            actualHeight = Convert.ToDouble(convertedHeight);
-
-            return actualHeight;
+            return Convert.ToDouble(_UomService.Convert(specificHeight, UOM.FeetInches, UOM.INTERNAL));
         }
         protected override WallHeight ServiceToBusiness(IEntityTranslatorService service, double value)
         {

@@ -18,65 +18,65 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
 
         override protected WallOpeningCollection BusinessToService(IEntityTranslatorService service, BindableWallOpeningCollection value)
         {
-            WallOpeningCollection WallOpeningCollection = new WallOpeningCollection();
+            WallOpeningCollection wallOpenings = new WallOpeningCollection();
             WallOpening lastWallOpening = null;
 
-            foreach (BindableWallOpening BindableWallOpening in value)
-                if (BothDistanceAndLengthAreNotNullOrNotEmpty(BindableWallOpening)) {
+            foreach (BindableWallOpening bindableOpening in value)
+                if (DistanceOrLengthIsNotNullOrEmpty(bindableOpening)) {
 
-                    if (BindableWallOpening.Distance == null) BindableWallOpening.Distance = "0'";
-                    if (BindableWallOpening.Length == null) BindableWallOpening.Length = "0'";
+                    if (bindableOpening.Distance == null) bindableOpening.Distance = "0'";
+                    if (bindableOpening.Length == null) bindableOpening.Length = "0'";
 
-                    WallOpening WallOpening = new WallOpening();
+                    WallOpening wallOpening = new WallOpening();
 
-                    WallOpening.Dimension = BindableWallOpening.Dimension;
-                    WallOpening.Description = BindableWallOpening.Description;
-                    WallOpening.Length = Convert.ToDouble(_UomService.Convert(BindableWallOpening.Length, UOM.FeetInches, UOM.INTERNAL));
+                    wallOpening.Dimension = bindableOpening.Dimension;
+                    wallOpening.Description = bindableOpening.Description;
+                    wallOpening.Length = Convert.ToDouble(_UomService.Convert(bindableOpening.Length, UOM.FeetInches, UOM.INTERNAL));
 
 
-                    WallOpening.Distance = getWallOpeningDistance(BindableWallOpening, WallOpening, lastWallOpening);
+                    wallOpening.Distance = getWallOpeningDistance(bindableOpening, wallOpening, lastWallOpening);
 
-                    lastWallOpening = WallOpening;
-                    WallOpeningCollection.Add(WallOpening);
+                    lastWallOpening = wallOpening;
+                    wallOpenings.Add(wallOpening);
                 }
             
-            return WallOpeningCollection;
+            return wallOpenings;
         }
 
         override protected BindableWallOpeningCollection ServiceToBusiness(IEntityTranslatorService service, WallOpeningCollection value)
         {
-            BindableWallOpeningCollection BindableWallOpeningCollection = new BindableWallOpeningCollection();
+            BindableWallOpeningCollection bindableOpenings = new BindableWallOpeningCollection();
             WallOpening lastWallOpening = null;
             
-            foreach (WallOpening WallOpening in value) 
+            foreach (WallOpening wallOpening in value) 
             {
-                BindableWallOpening BindableWallOpening = new BindableWallOpening();
-                if (WallOpening.Dimension == null) WallOpening.Dimension = new WallLineDimension(WallLineDimensionKey.CenterOfOpenings);
-                BindableWallOpening.Dimension = WallOpening.Dimension;
-                BindableWallOpening.Description = WallOpening.Description;
-                BindableWallOpening.Length = _UomService.Convert(WallOpening.Length.ToString(), UOM.INTERNAL, UOM.FeetInches);
+                BindableWallOpening bindableOpening = new BindableWallOpening();
+                if (wallOpening.Dimension == null) wallOpening.Dimension = new WallLineDimension(WallLineDimensionKey.CenterOfOpenings);
+                bindableOpening.Dimension = wallOpening.Dimension;
+                bindableOpening.Description = wallOpening.Description;
+                bindableOpening.Length = _UomService.Convert(wallOpening.Length.ToString(), UOM.INTERNAL, UOM.FeetInches);
 
-                BindableWallOpening.Distance = getBindableWallOpeningDistance(WallOpening, lastWallOpening);
+                bindableOpening.Distance = getBindableWallOpeningDistance(wallOpening, lastWallOpening);
 
-                lastWallOpening = WallOpening;
-                BindableWallOpeningCollection.Add(BindableWallOpening);
+                lastWallOpening = wallOpening;
+                bindableOpenings.Add(bindableOpening);
             }
 
-            return BindableWallOpeningCollection;
+            return bindableOpenings;
         }
 
-        protected double getWallOpeningDistance(BindableWallOpening BindableWallOpening, WallOpening WallOpening, WallOpening lastWallOpening)
+        protected double getWallOpeningDistance(BindableWallOpening bindableOpening, WallOpening wallOpening, WallOpening lastWallOpening)
         {
-            double wallOpeningDistance = Convert.ToDouble(_UomService.Convert(BindableWallOpening.Distance, UOM.FeetInches, UOM.INTERNAL));
+            double wallOpeningDistance = Convert.ToDouble(_UomService.Convert(bindableOpening.Distance, UOM.FeetInches, UOM.INTERNAL));
 
-            if (BindableWallOpening.Dimension.Key == WallLineDimensionKey.CenterOfOpenings) {
+            if (bindableOpening.Dimension.Key == WallLineDimensionKey.CenterOfOpenings) {
                 if (lastWallOpening == null)
                 {
-                    wallOpeningDistance -= (WallOpening.Length / 2);
+                    wallOpeningDistance -= (wallOpening.Length / 2);
                 }
                 else
                 {
-                    wallOpeningDistance = wallOpeningDistance - (WallOpening.Length / 2) - (lastWallOpening.Length / 2);
+                    wallOpeningDistance = wallOpeningDistance - (wallOpening.Length / 2) - (lastWallOpening.Length / 2);
                 }
             }
 
@@ -90,58 +90,56 @@ namespace bribeLio.DesignCalculator.WallBracing.EntityTranslators
             return wallOpeningDistance;
         }
 
-        protected string getBindableWallOpeningDistance(WallOpening WallOpening, WallOpening lastWallOpening)
+        protected string getBindableWallOpeningDistance(WallOpening wallOpening, WallOpening lastWallOpening)
         {
             double bindableWallOpeningDistance;
-            if (WallOpening.Dimension.Key == WallLineDimensionKey.CenterOfOpenings)
+            if (wallOpening.Dimension.Key == WallLineDimensionKey.CenterOfOpenings)
             {
-                bindableWallOpeningDistance = getBindableCenterOfOpeningDistance(lastWallOpening, WallOpening);
+                bindableWallOpeningDistance = getBindableCenterOfOpeningDistance(lastWallOpening, wallOpening);
             }
             else {
-                bindableWallOpeningDistance = getBindableRunningDistance(lastWallOpening, WallOpening);
+                bindableWallOpeningDistance = getBindableRunningDistance(lastWallOpening, wallOpening);
             }
 
-            string Wallopeningbinddistance= _UomService.Convert(bindableWallOpeningDistance.ToString(), UOM.INTERNAL, UOM.FeetInches);
-            return Wallopeningbinddistance;
+            return _UomService.Convert(bindableWallOpeningDistance.ToString(), UOM.INTERNAL, UOM.FeetInches);
         }
 
-        protected double getBindableRunningDistance(WallOpening lastWallOpening, WallOpening WallOpening)
+        protected double getBindableRunningDistance(WallOpening lastWallOpening, WallOpening wallOpening)
         {
             double bindableWallOpeningDistance;
             if (lastWallOpening == null)
             {
-                bindableWallOpeningDistance = WallOpening.Distance;
+                bindableWallOpeningDistance = wallOpening.Distance;
             }
             else
             {
-                bindableWallOpeningDistance = WallOpening.Distance - lastWallOpening.Distance - lastWallOpening.Length;
+                bindableWallOpeningDistance = wallOpening.Distance - lastWallOpening.Distance - lastWallOpening.Length;
             }
 
             return bindableWallOpeningDistance;
         }
 
-        protected double getBindableCenterOfOpeningDistance(WallOpening lastWallOpening, WallOpening WallOpening)
+        protected double getBindableCenterOfOpeningDistance(WallOpening lastWallOpening, WallOpening wallOpening)
         {
             double bindableWallOpeningDistance;
             if (lastWallOpening == null)
             {
-                bindableWallOpeningDistance = WallOpening.Distance + (WallOpening.Length / 2);
+                bindableWallOpeningDistance = wallOpening.Distance + (wallOpening.Length / 2);
             }
             else
             {
                 double lastWallOpeningRoughCenter = lastWallOpening.Distance + (lastWallOpening.Length / 2);
-                bindableWallOpeningDistance = WallOpening.Distance - lastWallOpeningRoughCenter + (WallOpening.Length / 2);
+                bindableWallOpeningDistance = wallOpening.Distance - lastWallOpeningRoughCenter + (wallOpening.Length / 2);
             }
             
             return bindableWallOpeningDistance;
         }
 
-        protected static bool BothDistanceAndLengthAreNotNullOrNotEmpty(BindableWallOpening BindableWallOpening)
+        protected static bool DistanceOrLengthIsNotNullOrEmpty(BindableWallOpening bindableOpening)
         {
-            bool distanceNotEmptyOrNull = (BindableWallOpening.Distance != null && !BindableWallOpening.Distance.Equals(string.Empty));
-            bool lengthNotEmptyOrNull = (BindableWallOpening.Length != null && !BindableWallOpening.Length.Equals(string.Empty));
-            bool WallOpeningNotEmptyOrNull = distanceNotEmptyOrNull ? true : lengthNotEmptyOrNull;
-            return WallOpeningNotEmptyOrNull;
+            bool distanceNotEmptyOrNull = (bindableOpening.Distance != null && !bindableOpening.Distance.Equals(string.Empty));
+            bool lengthNotEmptyOrNull = (bindableOpening.Length != null && !bindableOpening.Length.Equals(string.Empty));
+            return distanceNotEmptyOrNull || lengthNotEmptyOrNull;
         }
 
     }
