@@ -6,14 +6,14 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
     [Serializable]
     public class BracingCollection : List<Bracing>
     {
-        public bool Equals(BracingCollection comparingCollecion)
+        public bool Equals(BracingCollection comparingCollection)
         {
-            if(comparingCollecion.Count != Count)
+            if(comparingCollection.Count != Count)
             {
                 return false;
             }
             int index=0;
-            foreach(Bracing b in comparingCollecion)
+            foreach(Bracing b in comparingCollection)
             {
                 if(!b.Equals(this[index++]))
                 {

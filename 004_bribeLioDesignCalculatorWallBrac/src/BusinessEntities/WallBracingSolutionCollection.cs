@@ -13,8 +13,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
         {
             get
             {
-                BracingMethodCollection methodBracings = getAllSupportedMethods();
-                return methodBracings; 
+                return getAllSupportedMethods();
             }
         }
 
@@ -57,8 +56,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
 
         protected bool solutionsWithRequestedBracingMethod(WallBracingSolution solution)
         {
-            bool results = solution.Method.Key == requestedBracingMethod.Key;
-            return results;
+            return solution.Method.Key == requestedBracingMethod.Key;
         }
     }
 }
