@@ -65,8 +65,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         {
             // Runs the calculator once over the whole wall, from 0 to the full length in inches.
             // It keeps every method the calculator solved, with no further filtering or sorting.
-            WallBracingSolutionCollection retrunSolutionSet = getBaseSolutions(wall);
-            return retrunSolutionSet;
+            return getBaseSolutions(wall);
         }
 
         /// <summary>
@@ -88,7 +87,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // points may move.
             double midPoint = wall.Length / 2;
 
-            WallBracingSolutionCollection retrunSolutionSet = new WallBracingSolutionCollection();
+            WallBracingSolutionCollection returnSolutionSet = new WallBracingSolutionCollection();
             WallBracingSolution defaultWallBracingSolution;
             BracingMethodKey key;
 
@@ -103,13 +102,13 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 {
                     defaultWallBracingSolution = defaultMethodSolutionSet.GetSolution(BracingMethodKey.AlternateBracingOnly);
                 }
-                retrunSolutionSet.Add(defaultWallBracingSolution);
+                returnSolutionSet.Add(defaultWallBracingSolution);
 
                 // Adds every variant that survives removing alternate panels one or more at a
                 // time, so the set holds the starting solution plus its reduced forms before
                 // sorting.
-                retrunSolutionSet = removeUnnessaryShearBraces(defaultWallBracingSolution, retrunSolutionSet);
-                retrunSolutionSet.Sort(new solutionOrderer());
+                returnSolutionSet = removeUnnecessaryShearBraces(defaultWallBracingSolution, returnSolutionSet);
+                returnSolutionSet.Sort(new solutionOrderer());
             }
             else // individual bracing
             {
@@ -124,7 +123,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     {
                         WallBracingSolution noBracingsNeeded = defaultMethodSolutionSet.GetSolution(method.Key);
                         noBracingsNeeded.BracedWallSupplied = "0%";
-                        retrunSolutionSet.Add(noBracingsNeeded);
+                        returnSolutionSet.Add(noBracingsNeeded);
                     }
                     else
                     {
@@ -132,17 +131,17 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                         // Tries start points from 0 and end points up to the full length for this
                         // method. Only unique, valid solutions are added, already sorted by
                         // solutionOrderer.
-                        retrunSolutionSet.AddRange(GetSolutionsByMethod(wall, wallLength, defaultMethodSolutionSet, key, 00, midPoint));
+                        returnSolutionSet.AddRange(GetSolutionsByMethod(wall, wallLength, defaultMethodSolutionSet, key, 00, midPoint));
                     }
                 }
             }
             // Nothing survived validation in either branch, so the caller gets an
             // IRCProblemMessage with code 20 instead of an empty collection.
-            if (retrunSolutionSet.Count == 0)
+            if (returnSolutionSet.Count == 0)
             {
                 throw new IRCWallBracingCalculator.IRCProblemMessage(20, "The wall layout provided is insufficient to meet IRC braced wall line requirements for the conditions specified. It is possible that revising the geometry to increase clear distances between openings may result in a passing condition.");
             }
-            return retrunSolutionSet;
+            return returnSolutionSet;
         }
 
         /// <summary>
@@ -152,8 +151,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         protected WallBracingSolutionCollection getBaseSolutions(WallLine wall)
         {
             double defaultWallLength = Convert.ToDouble(_UOM_Service.Convert(wall.Length.ToString(), UOM.Millimeter, UOM.Inch));
-            WallBracingSolutionCollection ircSolutions = getSolutions(wall, 0, defaultWallLength);
-            return ircSolutions;
+            return getSolutions(wall, 0, defaultWallLength);
         }
 
         /// <summary>
@@ -163,8 +161,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         protected WallBracingSolutionCollection getSolutions(WallLine wall, double startLocation, double wallLength)
         {
             IWallLineSolution solution = GetIWallLineSolution(wall, startLocation, wallLength);
-            WallBracingSolutionCollection returnSolutions = GetSolutionSet(solution, wall);
-            return returnSolutions;
+            return GetSolutionSet(solution, wall);
         }
 
         /// <summary>
@@ -183,7 +180,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             SeismicDesignCateogryAndWindSpeed seismicWind = getSeismicWindDesignCategoryFromProblem(wall.SeismicWindDesignCategory);
             Condition2003 condition = getCondition(wall.ConditionSlashStory);
             BracingMethods bracingMethod = getBracing(wall.AlternateBracing);
-            IRCWallBracingCalculator.WallLocation wallLocation = getLocaction(wall.Location);
+            IRCWallBracingCalculator.WallLocation wallLocation = getLocation(wall.Location);
             // Length, height and maximum opening height are stored in millimeters and the
             // calculator takes inches, so all three are converted. The full wall length is passed
             // alongside startLocation and endLocation.
@@ -243,10 +240,10 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     solution.BracingDescription = output.CalculationDescription;
                     // Each calculator warning becomes a solution note with Warning severity,
                     // keeping the calculator's message text.
-                    foreach (IRCProblemMessage mgs in output.WarningMessages)
+                    foreach (IRCProblemMessage message in output.WarningMessages)
                     {
                         ilSolutionNote note = new ilSolutionNote();
-                        note.Note = mgs.Message;
+                        note.Note = message.Message;
                         note.Severity = new Severity(ilSeverityKey.Warning);
                         solution.AdditionalNotes.Add(note);
                     }
@@ -273,8 +270,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         {
             // Collects candidates for one method only; each is checked against those already kept
             // before it is added.
-            WallBracingSolutionCollection retrunSolutionSet = new WallBracingSolutionCollection();
-            WallBracingSolution deaultMethodSolution = sampleSolutionSet.GetSolution(methodKey);
+            WallBracingSolutionCollection returnSolutionSet = new WallBracingSolutionCollection();
+            WallBracingSolution defaultMethodSolution = sampleSolutionSet.GetSolution(methodKey);
             // The shortest panel of the base solution, converted to inches, sets how small a
             // shifted span may be. It indexes the first bracing, so the base solution must have at
             // least one.
@@ -282,31 +279,31 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
 
             // Both lists are in inches. Start points step up from startLocation and end points
             // step down from the wall end, each by the method's minimum panel length.
-            List<double> startLocations = getStartLocations(startLocation, midPoint, deaultMethodSolution);
-            List<double> endLocations = getEndLocations(endLocation, midPoint, deaultMethodSolution);
+            List<double> startLocations = getStartLocations(startLocation, midPoint, defaultMethodSolution);
+            List<double> endLocations = getEndLocations(endLocation, midPoint, defaultMethodSolution);
 
             foreach (double x in startLocations)
             {
-                double start = (double)x;
+                double start = x;
                 // Every start is paired with every end, so three starts and two ends give six
                 // spans to try.
                 foreach (double y in endLocations)
                 {
-                    double end = (double)y;
+                    double end = y;
                     // The unshifted span is the base run itself, so its solution is reused rather
                     // than calling the calculator again.
                     if (start == startLocation && end == endLocation)
                     {
                         WallBracingSolution alternateSolution = sampleSolutionSet.GetSolution(methodKey);
-                        if (solutionIsUniqueAndValid(retrunSolutionSet, alternateSolution)) { retrunSolutionSet.Add(alternateSolution); }
+                        if (solutionIsUniqueAndValid(returnSolutionSet, alternateSolution)) { returnSolutionSet.Add(alternateSolution); }
                     }
                     else
                     {
                         // A shifted span is only calculated when it holds at least two shortest
                         // panels. Example: with a 48 in shortest panel, start 48 and end 120 give
                         // 72 / 48 = 1.5 and are skipped; end 144 gives 2 and is calculated.
-                        double wallLenghtToPanelLengthRatio = Convert.ToDouble(end - start) / defaultPanelLength;
-                        if (wallLenghtToPanelLengthRatio >= 2)
+                        double wallLengthToPanelLengthRatio = (end - start) / defaultPanelLength;
+                        if (wallLengthToPanelLengthRatio >= 2)
                         {
                             try
                             {
@@ -314,7 +311,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                                 // not solve this method and GetSolution yields null,
                                 // solutionIsUniqueAndValid rejects it.
                                 WallBracingSolution alternateSolution = this.getSolutions(wall, start, end).GetSolution(methodKey);
-                                if (solutionIsUniqueAndValid(retrunSolutionSet, alternateSolution)) { retrunSolutionSet.Add(alternateSolution); }
+                                if (solutionIsUniqueAndValid(returnSolutionSet, alternateSolution)) { returnSolutionSet.Add(alternateSolution); }
                             }
                             catch (Exception)
                             {
@@ -328,8 +325,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             }
             // Sorted with the same ordering used for continuously sheathed walls, so solutions
             // with the fewest alternate panels come first.
-            retrunSolutionSet.Sort(new IRCWallBracingCalculatorAdapter.solutionOrderer());
-            return retrunSolutionSet;
+            returnSolutionSet.Sort(new IRCWallBracingCalculatorAdapter.solutionOrderer());
+            return returnSolutionSet;
         }
 
         /// <summary>
@@ -389,15 +386,15 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         /// <summary>
         /// Gets the percent string.
         /// </summary>
-        /// <param name="precentage">The precentage.</param>
+        /// <param name="percentage">The percentage.</param>
         /// <returns></returns>
-        protected string getPercentString(double precentage)
+        protected string getPercentString(double percentage)
         {
             // NaN from the calculator means no percentage applies. Otherwise, adding 0.005 before
             // scaling and truncating rounds to the nearest whole percent: 0.3751 gives 38.01 and
             // so 38%, while 0.3749 gives 37.99 and so 37%.
-            if (Double.IsNaN(precentage)) { return "Not Applicable"; }
-            return ((int)((precentage + 0.005) * 100)).ToString() + "%";
+            if (Double.IsNaN(percentage)) { return "Not Applicable"; }
+            return ((int)((percentage + 0.005) * 100)).ToString() + "%";
         }
 
         /// <summary>
@@ -509,12 +506,11 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         /// </summary>
         /// <param name="length">The length.</param>
         /// <returns></returns>
-        protected int covertMillimeterToRoundedUpInch(double length)
+        protected int convertMillimeterToRoundedUpInch(double length)
         {
             // Math.Ceiling rounds any fraction up: 1000 mm is about 39.37 in and gives 40.
-            int value = (int)Math.Ceiling(Convert.ToDouble(_UOM_Service.Convert(length.ToString(),
+            return (int)Math.Ceiling(Convert.ToDouble(_UOM_Service.Convert(length.ToString(),
                 UOM.Millimeter, UOM.Inch)));
-            return value;
         }
 
         /// <summary>
@@ -522,7 +518,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         /// </summary>
         /// <param name="wallLocation">The wall location.</param>
         /// <returns></returns>
-        protected IRCWallBracingCalculator.WallLocation getLocaction(ilWallLocation wallLocation)
+        protected IRCWallBracingCalculator.WallLocation getLocation(ilWallLocation wallLocation)
         {
             // Only interior brace walls and exterior walls are accepted; any other key throws
             // before the calculator runs.
@@ -617,7 +613,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         /// <returns></returns>
         protected string getPercentRequired(double percent)
         {
-            // Same rounding as getPercentString; removeUnnessaryShearBraces also uses it to write
+            // Same rounding as getPercentString; removeUnnecessaryShearBraces also uses it to write
             // a supplied percentage.
             if (Double.IsNaN(percent)) { return "Not Applicable"; }
             return ((int)((percent + 0.005) * 100)).ToString() + "%";
@@ -626,14 +622,14 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         /// <summary>
         /// Solutions the is unique and valid.
         /// </summary>
-        /// <param name="retrunSolutionSet">The retrun solution set.</param>
+        /// <param name="returnSolutionSet">The retrun solution set.</param>
         /// <param name="methodSolution">The method solution.</param>
         /// <returns></returns>
-        protected bool solutionIsUniqueAndValid(WallBracingSolutionCollection retrunSolutionSet, WallBracingSolution methodSolution)
+        protected bool solutionIsUniqueAndValid(WallBracingSolutionCollection returnSolutionSet, WallBracingSolution methodSolution)
         {
             // Uniqueness is checked first, so a null solution returns false before solutionIsValid
             // can touch it.
-            return (this.SolutionIsUnique(methodSolution, retrunSolutionSet) && this.solutionIsValid(methodSolution));
+            return (this.SolutionIsUnique(methodSolution, returnSolutionSet) && this.solutionIsValid(methodSolution));
         }
 
         /// <summary>
@@ -641,17 +637,17 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         /// </summary>
         /// <param name="solution">The solution.</param>
         /// <returns></returns>
-        protected bool SolutionIsUnique(WallBracingSolution solution, WallBracingSolutionCollection returnSoutionSet)
+        protected bool SolutionIsUnique(WallBracingSolution solution, WallBracingSolutionCollection returnSolutionSet)
         {
             // A duplicate needs the same method key and panel collections that
             // BracingCollection.Equals considers equal. The same panels under another method still
             // count as unique.
             if (solution == null) { return false; }
-            foreach (WallBracingSolution augSolution in returnSoutionSet)
+            foreach (WallBracingSolution keptSolution in returnSolutionSet)
             {
-                if (augSolution.Method.Key == solution.Method.Key)
+                if (keptSolution.Method.Key == solution.Method.Key)
                 {
-                    if (augSolution.BracedWallLine.Bracings.Equals(solution.BracedWallLine.Bracings)) { return false; }
+                    if (keptSolution.BracedWallLine.Bracings.Equals(solution.BracedWallLine.Bracings)) { return false; }
                 }
             }
             return true;
@@ -688,8 +684,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // the table has no value, never exceeds a length, so such panels pass.
             foreach (Bracing brace in solution.BracedWallLine.Bracings)
             {
-                double minPanle = GetBracingMinimumPanel(solution, brace);
-                if (minPanle > brace.Length) { return false; }
+                double minPanel = GetBracingMinimumPanel(solution, brace);
+                if (minPanel > brace.Length) { return false; }
             }
             return true;
         }
@@ -712,7 +708,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
 
             foreach (Bracing brace in solution.BracedWallLine.Bracings)
             {
-                double minPanle = GetBracingMinimumPanel(solution, brace);
+                double minPanel = GetBracingMinimumPanel(solution, brace);
 
                 if (lastBrace != null)
                 {
@@ -720,9 +716,9 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     // minimum length, to the current panel's midpoint. Example: a previous panel
                     // at 0 with length and minimum 1219.2 gives 609.6; a current panel at 7000
                     // with length 1219.2 has midpoint 7609.6; the 7000 gap passes against 7620.
-                    double lastBracEnd = ((lastBrace.Distance) + lastBrace.Length) - (lastPanelLength / 2);
-                    double currectBracMid = (brace.Distance) + (brace.Length / 2);
-                    double distanceBetweenBracings = currectBracMid - lastBracEnd;
+                    double lastBraceEnd = ((lastBrace.Distance) + lastBrace.Length) - (lastPanelLength / 2);
+                    double currentBraceMid = (brace.Distance) + (brace.Length / 2);
+                    double distanceBetweenBracings = currentBraceMid - lastBraceEnd;
                     // Rounding to five decimals means a gap that differs from the limit only by
                     // floating-point error from the unit conversions does not fail.
                     if (Math.Round(distanceBetweenBracings, 5) > maxDistanceBetweenBracings) { return false; }
@@ -730,7 +726,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 // When the list is in Distance order, as getBracedWall leaves it, lastBrace is the
                 // neighbor to the left of the next panel.
                 lastBrace = brace;
-                lastPanelLength = minPanle;
+                lastPanelLength = minPanel;
             }
             return true;
         }
@@ -749,14 +745,14 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // The left gap is the first panel's distance from the wall start; the right gap is the
             // wall length minus the far edge of the last panel. Example: on a 6096 mm wall, a last
             // panel at 4000 that is 1219.2 long leaves 876.8 mm on the right.
-            double leftSidePlaceInFeet = Math.Round(leftSideBrace.Distance, 5);
+            double leftSideDistance = Math.Round(leftSideBrace.Distance, 5);
             Bracing rightSideBrace = solution.BracedWallLine.Bracings[solution.BracedWallLine.Bracings.Count - 1];
-            double rightSidePlaceInFeet = Math.Round(
+            double rightSideDistance = Math.Round(
                 solution.BracedWallLine.Length - (rightSideBrace.Distance + rightSideBrace.Length), 5);
 
             // A gap above the limit on either side fails. With a limit of 0, any gap at all fails,
             // so panels must touch both ends.
-            if (leftSidePlaceInFeet > maxDistanceFromWallEnd || rightSidePlaceInFeet > maxDistanceFromWallEnd) { return false; } 
+            if (leftSideDistance > maxDistanceFromWallEnd || rightSideDistance > maxDistanceFromWallEnd) { return false; } 
 
             return true;
         }
@@ -769,17 +765,17 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         protected double getMaxDistanceFromEndOfWall(WallBracingSolution solution)
         {
             // 150 inches is the default limit, 3810 mm after conversion.
-            double maxDistanceFromEndOfWal = 150;
+            double maxDistanceFromEndOfWall = 150;
             // Only a non-exterior wall in D0, D1 or D2 gets a tighter limit: Method3 and SWH get
             // 96 inches (2438.4 mm), and every other method gets 0.
             if (SeismicCategoryIsInD(solution.BracedWallLine.SeismicWindDesignCategory)
                 && (solution.BracedWallLine.Location.Key != WallLocationKey.ExteriorWall))
             {
                 if (solution.Method.Key == BracingMethodKey.Method3
-                    || solution.Method.Key == BracingMethodKey.AlternateBracingOnly) { maxDistanceFromEndOfWal = 96; }
-                else { maxDistanceFromEndOfWal = 0; }
+                    || solution.Method.Key == BracingMethodKey.AlternateBracingOnly) { maxDistanceFromEndOfWall = 96; }
+                else { maxDistanceFromEndOfWall = 0; }
             }
-            return Convert.ToDouble(_UOM_Service.Convert(maxDistanceFromEndOfWal.ToString(), UOM.Inch,   UOM.Millimeter));
+            return Convert.ToDouble(_UOM_Service.Convert(maxDistanceFromEndOfWall.ToString(), UOM.Inch,   UOM.Millimeter));
         }
 
         /// <summary>
@@ -836,10 +832,10 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // Height in whole feet selects the table row; only 8 to 12 feet have entries, and
             // every other height gets -1.
             int height = Convert.ToInt32(_UOM_Service.Convert(wallHeight.ToString(), UOM.Millimeter, UOM.Feet));
-            // isSWH covers both SWH sizes, and every other alternate type falls into the GB rows.
-            // isNotA_B_C is true for D0, D1 and D2.
-            bool isSWH = (type.Key == ilBracingTypeKey.ISB12 || type.Key == ilBracingTypeKey.ISB18);
-            bool isNotA_B_C = (category.Key == SeismicWindDesignCategoryKey.D0orWind_LT_110mph
+            // isShearBrace covers both SWH sizes, and every other alternate type falls into the GB rows.
+            // isCategoryD is true for D0, D1 and D2.
+            bool isShearBrace = (type.Key == ilBracingTypeKey.ISB12 || type.Key == ilBracingTypeKey.ISB18);
+            bool isCategoryD = (category.Key == SeismicWindDesignCategoryKey.D0orWind_LT_110mph
                                 || category.Key == SeismicWindDesignCategoryKey.D1orWind_LT_110mph
                                 || category.Key == SeismicWindDesignCategoryKey.D2orWind_LT_110mph);
 
@@ -857,7 +853,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 switch (height)
                 {
                     case 8:
-                        if (isSWH)
+                        if (isShearBrace)
                         {
                             if (story.Key == ConditionSlashStoryKey.TopOfTwoStory
                                 || story.Key == ConditionSlashStoryKey.FirstStoryOfThreeStory) { minimumLength = 18; }
@@ -866,14 +862,14 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                         else if (story.Key == ConditionSlashStoryKey.OneStory
                             || story.Key == ConditionSlashStoryKey.FirstStoryOfTwoStroy)
                         {
-                            if (isNotA_B_C) { minimumLength = 32; }
+                            if (isCategoryD) { minimumLength = 32; }
                             else { minimumLength = 28; }
 
                         }
                         else { minimumLength = -1; }
                         break;
                     case 9:
-                        if (isSWH)
+                        if (isShearBrace)
                         {
                             if (story.Key == ConditionSlashStoryKey.TopOfTwoStory
                                 || story.Key == ConditionSlashStoryKey.FirstStoryOfThreeStory) { minimumLength = 18; }
@@ -887,7 +883,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                         else { minimumLength = -1; }
                         break;
                     case 10:
-                        if (isSWH) { minimumLength = 18; }
+                        if (isShearBrace) { minimumLength = 18; }
                         else if (story.Key == ConditionSlashStoryKey.OneStory
                             || story.Key == ConditionSlashStoryKey.FirstStoryOfTwoStroy)
                         {
@@ -896,21 +892,21 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                         else { minimumLength = -1; }
                         break;
                     case 11:
-                        if (isSWH) { minimumLength = 18; }
+                        if (isShearBrace) { minimumLength = 18; }
                         else if (story.Key == ConditionSlashStoryKey.OneStory
                             || story.Key == ConditionSlashStoryKey.FirstStoryOfTwoStroy)
                         {
-                            if (isNotA_B_C) { minimumLength = -1; }
+                            if (isCategoryD) { minimumLength = -1; }
                             else { minimumLength = 38; }
                         }
                         else { minimumLength = -1; }
                         break;
                     case 12:
-                        if (isSWH) { minimumLength = 18; }
+                        if (isShearBrace) { minimumLength = 18; }
                         else if (story.Key == ConditionSlashStoryKey.OneStory
                             || story.Key == ConditionSlashStoryKey.FirstStoryOfTwoStroy)
                         {
-                            if (isNotA_B_C) { minimumLength = -1; }
+                            if (isCategoryD) { minimumLength = -1; }
                             else { minimumLength = 42; }
                         }
                         else { minimumLength = -1; }
@@ -933,7 +929,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         }
 
         protected double getMinimumStandardPanelLength(BracingMethod method, ilWallLocation location,
-            bool isContinuouslySheathed, double wallHieght, double maxOpeningHieght)
+            bool isContinuouslySheathed, double wallHeight, double maxOpeningHeight)
         {
             double minimumLength;
 
@@ -946,11 +942,11 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 minimumLength = Convert.ToDouble(_UOM_Service.Convert(8.ToString(),
                 UOM.Feet, UOM.Millimeter));
             }
-            else if (method.Key == BracingMethodKey.Method1) { minimumLength = wallHieght / Math.Tan(Math.PI / 3); }
+            else if (method.Key == BracingMethodKey.Method1) { minimumLength = wallHeight / Math.Tan(Math.PI / 3); }
             //(Continuously Sheathed (MW or MS or GB)) 
             else if (isContinuouslySheathed)
             {
-                minimumLength = getContinuouslySheathedMinPanel(wallHieght, maxOpeningHieght);
+                minimumLength = getContinuouslySheathedMinPanel(wallHeight, maxOpeningHeight);
             }
             else
             {
@@ -961,16 +957,16 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             return minimumLength;
         }
 
-        protected double getContinuouslySheathedMinPanel(double wallHieght, double maxOpeningHieght)
+        protected double getContinuouslySheathedMinPanel(double wallHeight, double maxOpeningHeight)
         {
 
             double minimumLength;
-            int height = Convert.ToInt32(_UOM_Service.Convert(wallHieght.ToString(), UOM.Millimeter, UOM.Feet));
-            int heightIncerment;
+            int height = Convert.ToInt32(_UOM_Service.Convert(wallHeight.ToString(), UOM.Millimeter, UOM.Feet));
+            int heightIncrement;
 
             // The ratio of the tallest opening to the wall height picks the band: above 0.85,
             // above 0.65 up to 0.85, or 0.65 and below.
-            double openingPlusBrace = maxOpeningHieght / wallHieght;
+            double openingPlusBrace = maxOpeningHeight / wallHeight;
             double lowBracePanel;
 
             // Within the two upper bands, the minimum is interpolated linearly between the band's
@@ -986,7 +982,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     lowOpeningPercentage = 85;
                     lowBracePanel = 32;
                     highBracePanel = 48;
-                    heightIncerment = 6;
+                    heightIncrement = 6;
                 }
                 else
                 {
@@ -994,13 +990,13 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     lowOpeningPercentage = 65;
                     lowBracePanel = 24;
                     highBracePanel = 32;
-                    heightIncerment = 4;
+                    heightIncrement = 4;
                 }
 
                 // The low end grows by three quarters of the band's increment per foot, truncated,
                 // so 4 becomes 3 and 6 becomes 4; the high end grows by the full increment.
-                lowBracePanel = getPanelConstraint(height, lowBracePanel, (int)(heightIncerment * .75));
-                highBracePanel = getPanelConstraint(height, highBracePanel, heightIncerment);
+                lowBracePanel = getPanelConstraint(height, lowBracePanel, (int)(heightIncrement * .75));
+                highBracePanel = getPanelConstraint(height, highBracePanel, heightIncrement);
 
                 // The ratio is turned into a percentage so it matches the band limits. Example: a
                 // 9 ft wall with a 0.75 ratio gives low 24 + 3 = 27, high 32 + 4 = 36, and 27 + 9
@@ -1014,8 +1010,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 // At 0.65 and below there is no interpolation: 24 in plus 3 in per foot above 8
                 // ft, so a 10 ft wall needs 30 in.
                 lowBracePanel = 24;
-                heightIncerment = 3;
-                minimumLength = getPanelConstraint(height, lowBracePanel, heightIncerment);
+                heightIncrement = 3;
+                minimumLength = getPanelConstraint(height, lowBracePanel, heightIncrement);
             }
             // Rounded up to a whole inch before conversion, so 31.5 in becomes 32 in, which is
             // 812.8 mm.
@@ -1040,36 +1036,36 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
         /// <summary>
         /// Gets the panel constraint.
         /// </summary>
-        /// <param name="wallHeigthFeet">The wall heigth feet.</param>
+        /// <param name="wallHeightFeet">The wall heigth feet.</param>
         /// <param name="lowBracedPanelConstraint">The low braced panel constraint.</param>
         /// <returns></returns>
-        protected double getPanelConstraint(int wallHeigthFeet, double lowBracedPanelConstraint, int heightIncermentInches)
+        protected double getPanelConstraint(int wallHeightFeet, double lowBracedPanelConstraint, int heightIncrementInches)
         {
             // Adds the increment once per foot above 8 for walls of 9 to 12 ft; any other height,
             // 8 included, returns the base value unchanged.
-            switch (wallHeigthFeet)
+            switch (wallHeightFeet)
             {
                 case 9:
-                    lowBracedPanelConstraint += heightIncermentInches;
+                    lowBracedPanelConstraint += heightIncrementInches;
                     break;
                 case 10:
-                    lowBracedPanelConstraint += heightIncermentInches * 2;
+                    lowBracedPanelConstraint += heightIncrementInches * 2;
                     break;
                 case 11:
-                    lowBracedPanelConstraint += heightIncermentInches * 3;
+                    lowBracedPanelConstraint += heightIncrementInches * 3;
                     break;
                 case 12:
-                    lowBracedPanelConstraint += heightIncermentInches * 4;
+                    lowBracedPanelConstraint += heightIncrementInches * 4;
                     break;
             }
             return lowBracedPanelConstraint;
         }
 
-        protected WallBracingSolutionCollection removeUnnessaryShearBraces(WallBracingSolution startingSolution, WallBracingSolutionCollection retrunSolutionSet)
+        protected WallBracingSolutionCollection removeUnnecessaryShearBraces(WallBracingSolution startingSolution, WallBracingSolutionCollection returnSolutionSet)
         {
             // Reads the number before the percent sign of the required percentage string, so 37%
             // becomes 0.37.
-            double precentBracedRequired = Convert.ToDouble(startingSolution.BracedWallRequired.TrimEnd('%')) / 100;
+            double percentBracedRequired = Convert.ToDouble(startingSolution.BracedWallRequired.TrimEnd('%')) / 100;
             // x tracks the index of the current panel so that the matching panel can be removed
             // from the copy.
             int x = 0;
@@ -1085,25 +1081,25 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     
                     // Supplied bracing is recomputed from the remaining panels and compared with
                     // the original requirement.
-                    double precentBraced = getPrecentBraced(solution.BracedWallLine.Bracings, solution.BracedWallLine.Length);
+                    double percentBraced = getPercentBraced(solution.BracedWallLine.Bracings, solution.BracedWallLine.Length);
 
                     // A candidate that still meets the requirement and passes validation is kept,
                     // then reduced further by recursion. Because duplicates are rejected, reaching
                     // the same panel set by removing panels in another order adds nothing.
-                    if (precentBracedRequired <= precentBraced && this.solutionIsUniqueAndValid(retrunSolutionSet, solution))
+                    if (percentBracedRequired <= percentBraced && this.solutionIsUniqueAndValid(returnSolutionSet, solution))
                     {
                         // The supplied string uses the same rounding as the required string.
-                        solution.BracedWallSupplied = this.getPercentRequired(precentBraced);
-                        retrunSolutionSet.Add(solution);
-                        retrunSolutionSet = this.removeUnnessaryShearBraces(solution, retrunSolutionSet);
+                        solution.BracedWallSupplied = this.getPercentRequired(percentBraced);
+                        returnSolutionSet.Add(solution);
+                        returnSolutionSet = this.removeUnnecessaryShearBraces(solution, returnSolutionSet);
                     }
                 }
                 x++;
             }
-            return retrunSolutionSet;
+            return returnSolutionSet;
         }
 
-        protected double getPrecentBraced(BracingCollection bracings, double wallLength)
+        protected double getPercentBraced(BracingCollection bracings, double wallLength)
         {
             double totalPanelLength = 0;
             foreach (Bracing brace in bracings)
@@ -1118,28 +1114,28 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 }
                 else { totalPanelLength += brace.Length; }
             }
-            double precentBracedRequired = totalPanelLength / wallLength;
-            return precentBracedRequired;
+            double percentBraced = totalPanelLength / wallLength;
+            return percentBraced;
         }
 
         /// <summary>
         /// Gets the start locations to be used in permutaion calculations
         /// </summary>
         /// <param name="startLocation">The start location.</param>
-        /// <param name="mindPoint">The mind point.</param>
+        /// <param name="midPoint">The mind point.</param>
         /// <param name="defaultMethodSolution">The default method solution.</param>
         /// <returns></returns>
-        protected List<double> getStartLocations(double startLocation, double mindPoint, WallBracingSolution defaultMethodSolution)
+        protected List<double> getStartLocations(double startLocation, double midPoint, WallBracingSolution defaultMethodSolution)
         {
             // The end-of-wall limit, in millimeters, bounds how far right the start points may go;
             // a limit of 0 is replaced by 96 inches, which is 2438.4 mm.
-            double maxDistanceFromWallEndInches = getMaxDistanceFromEndOfWall(defaultMethodSolution);
-            if (maxDistanceFromWallEndInches == 0) //panels are closer to the center of the wall, and start at the center
+            double maxDistanceFromWallEnd = getMaxDistanceFromEndOfWall(defaultMethodSolution);
+            if (maxDistanceFromWallEnd == 0) //panels are closer to the center of the wall, and start at the center
             {
-                maxDistanceFromWallEndInches = Convert.ToDouble(_UOM_Service.Convert(96.ToString(), UOM.Inch, UOM.Millimeter));
+                maxDistanceFromWallEnd = Convert.ToDouble(_UOM_Service.Convert(96.ToString(), UOM.Inch, UOM.Millimeter));
             }
 
-            double RightestStart = startLocation;
+            double rightestStart = startLocation;
 
             double panelLength;
             // The step between start points is the minimum panel length for the first panel's
@@ -1164,7 +1160,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             double lastPlaceToBeginPanelLength = defaultMethodSolution.BracedWallLine.Length - panelLength;
             // The upper bound for start points is the larger of the end-of-wall limit and the
             // midpoint, or the last fitting start when there is only one panel.
-            double leftEndPoint = getLeftSidePanelStartingEndPoint(defaultMethodSolution.BracedWallLine.Bracings.Count, mindPoint, lastPlaceToBeginPanelLength, maxDistanceFromWallEndInches);
+            double leftEndPoint = getLeftSidePanelStartingEndPoint(defaultMethodSolution.BracedWallLine.Bracings.Count, midPoint, lastPlaceToBeginPanelLength, maxDistanceFromWallEnd);
 
             List<double> startingLocations = new List<double>();
 
@@ -1174,31 +1170,31 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             // marker, keeps the original start alone.
             do
             {
-                startingLocations.Add(Convert.ToDouble(_UOM_Service.Convert(RightestStart.ToString(), UOM.Millimeter, UOM.Inch)));
-                RightestStart += panelLength;
-            } while (panelLength > 0 && RightestStart <= leftEndPoint);
+                startingLocations.Add(Convert.ToDouble(_UOM_Service.Convert(rightestStart.ToString(), UOM.Millimeter, UOM.Inch)));
+                rightestStart += panelLength;
+            } while (panelLength > 0 && rightestStart <= leftEndPoint);
             return startingLocations;
         }
 
-        protected double getLeftSidePanelStartingEndPoint(int wallbracingsCount, double midPoint, double lastPosiablePanelStartPoint, double lastPlaceFromEndOfWall)
+        protected double getLeftSidePanelStartingEndPoint(int wallbracingsCount, double midPoint, double lastPossiblePanelStartPoint, double lastPlaceFromEndOfWall)
         {
             List<double> checkSet = new List<double>();
             // With more than one panel the midpoint is compared; with one panel the last fitting
             // start is. The list is sorted and its last entry is returned, which is the larger
             // value.
             if (wallbracingsCount > 1) { checkSet.Add(midPoint); }
-            else { checkSet.Add(lastPosiablePanelStartPoint); }
+            else { checkSet.Add(lastPossiblePanelStartPoint); }
             checkSet.Add(lastPlaceFromEndOfWall);
             checkSet.Sort();
             return checkSet[checkSet.Count - 1];
         }
 
-        protected List<double> getEndLocations(double endLocaction, double midPoint, WallBracingSolution defaultMethodSolution)
+        protected List<double> getEndLocations(double endLocation, double midPoint, WallBracingSolution defaultMethodSolution)
         {
-            double maxDistanceFromWallEndInches = getMaxDistanceFromEndOfWall(defaultMethodSolution);
-            if (maxDistanceFromWallEndInches == 0) //panels are closer to the center of the wall, and start at the center
+            double maxDistanceFromWallEnd = getMaxDistanceFromEndOfWall(defaultMethodSolution);
+            if (maxDistanceFromWallEnd == 0) //panels are closer to the center of the wall, and start at the center
             {
-                maxDistanceFromWallEndInches = Convert.ToDouble(_UOM_Service.Convert(96.ToString(), UOM.Inch, UOM.Millimeter));
+                maxDistanceFromWallEnd = Convert.ToDouble(_UOM_Service.Convert(96.ToString(), UOM.Inch, UOM.Millimeter));
             }
 
             List<double> returnList = new List<double>();
@@ -1208,7 +1204,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             int x = defaultMethodSolution.BracedWallLine.Bracings.Count;
             if (x == 1)
             {
-                returnList.Add(endLocaction);
+                returnList.Add(endLocation);
                 return returnList;
             }
             else
@@ -1235,15 +1231,15 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 // Starts at the wall's full length and steps down by one panel while staying at or
                 // above the lower bound and within the wall (a step of -1 keeps the full length
                 // alone); each value is stored in inches.
-                double LeftestStart = wallLength;
+                double leftestStart = wallLength;
                 // Example: a 6096 mm wall with a 3810 mm limit and a 1219.2 mm panel gives a bound
                 // of 3505.2 mm, so the end points are 240, 192 and 144 in.
-                double rightEndPoint = getRightSidePanelLastEndingPoint(wallLength, midPoint, maxDistanceFromWallEndInches, panelLength);
+                double rightEndPoint = getRightSidePanelLastEndingPoint(wallLength, midPoint, maxDistanceFromWallEnd, panelLength);
 
-                while (LeftestStart >= rightEndPoint && LeftestStart <= wallLength)
+                while (leftestStart >= rightEndPoint && leftestStart <= wallLength)
                 {
-                    returnList.Add(Convert.ToDouble(_UOM_Service.Convert(LeftestStart.ToString(), UOM.Millimeter, UOM.Inch)));
-                    LeftestStart -= panelLength;
+                    returnList.Add(Convert.ToDouble(_UOM_Service.Convert(leftestStart.ToString(), UOM.Millimeter, UOM.Inch)));
+                    leftestStart -= panelLength;
                 }
             }
             return returnList;
@@ -1335,10 +1331,10 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                 public int Compare(WallBracingSolution x, WallBracingSolution y)
                 {
                     // Drops the trailing percent sign and parses the rest, so 37% compares as 37.
-                    int xPanels = Convert.ToInt32(x.BracedWallSupplied.Substring(0, x.BracedWallSupplied.Length - 1));
-                    int yPanels = Convert.ToInt32(y.BracedWallSupplied.Substring(0, y.BracedWallSupplied.Length - 1));
+                    int xPercentSupplied = Convert.ToInt32(x.BracedWallSupplied.Substring(0, x.BracedWallSupplied.Length - 1));
+                    int yPercentSupplied = Convert.ToInt32(y.BracedWallSupplied.Substring(0, y.BracedWallSupplied.Length - 1));
 
-                    return xPanels.CompareTo(yPanels);
+                    return xPercentSupplied.CompareTo(yPercentSupplied);
                 }
             }
             protected class solutionTotalDistanceFromBothEndOfWallComparer : IComparer<WallBracingSolution>
@@ -1348,17 +1344,17 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     // Left gap plus right gap, the same quantities checked against the end-of-wall
                     // limit. Example: on a 6096 mm wall, panels running from 600 to 1800 and from
                     // 4000 to 5800 give 600 + 296 = 896.
-                    double distanceD = (x.BracedWallLine.Bracings[0].Distance) +
+                    double xDistanceFromEnds = (x.BracedWallLine.Bracings[0].Distance) +
                                         (x.BracedWallLine.Length
                                         - (x.BracedWallLine.Bracings[x.BracedWallLine.Bracings.Count - 1].Distance
                                         + x.BracedWallLine.Bracings[x.BracedWallLine.Bracings.Count - 1].Length));
 
-                    double distanceXD = (y.BracedWallLine.Bracings[0].Distance) +
+                    double yDistanceFromEnds = (y.BracedWallLine.Bracings[0].Distance) +
                                         (y.BracedWallLine.Length
                                         - (y.BracedWallLine.Bracings[y.BracedWallLine.Bracings.Count - 1].Distance
                                         + y.BracedWallLine.Bracings[y.BracedWallLine.Bracings.Count - 1].Length));
 
-                    int orderedBy = distanceD.CompareTo(distanceXD);
+                    int orderedBy = xDistanceFromEnds.CompareTo(yDistanceFromEnds);
 
                     // Equal totals fall back to the left gap, so the solution whose first panel is
                     // nearer the wall start comes first.
