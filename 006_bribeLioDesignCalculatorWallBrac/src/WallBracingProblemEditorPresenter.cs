@@ -109,8 +109,8 @@ namespace bribeLio.DesignCalculator.WallBracing
                 string inches = _UomService.Convert(text, UOM.IMPERIALFEET, UOM.IMPERIALINCH);
                 string wallHeightInches = _UomService.Convert(wallHeight, UOM.IMPERIALFEET, UOM.IMPERIALINCH);
                 double openingInches = Convert.ToDouble(inches);
-                double wallHeightHeightInches = Convert.ToDouble(wallHeightInches);
-                if(openingInches > wallHeightHeightInches)
+                double wallHeightInchesValue = Convert.ToDouble(wallHeightInches);
+                if(openingInches > wallHeightInchesValue)
                     {
                     inches = wallHeightInches;
                     }
@@ -250,9 +250,9 @@ namespace bribeLio.DesignCalculator.WallBracing
         protected virtual void PopulateVeneerDatasource()
             {
             var datasource = new BooleanYesOrNoCollection();
-            foreach (var key in Enum.GetValues(typeof(BooleanYesOrNoKey)))
+            foreach (BooleanYesOrNoKey key in Enum.GetValues(typeof(BooleanYesOrNoKey)))
                 {
-                var item = new BooleanYesOrNo((BooleanYesOrNoKey)key);
+                var item = new BooleanYesOrNo(key);
                 datasource.Add(item);
                 }
             View.VeneerOptions = datasource;
@@ -267,7 +267,7 @@ namespace bribeLio.DesignCalculator.WallBracing
             {
             var newWallLine = WorkItem.Items.AddNew<WallLine>();
             var args = new WallBracingProblemEventArgs();
-            args.Problem = WorkItem.Items.Get<WallBracingProblem>("Main Problem");
+            args.Problem = WorkItem.Items.Get<WallBracingProblem>(Constants.EntityNames.MainProblem);
             newWallLine.SeismicWindDesignCategory = args.Problem.SeismicWindDesignCategory;
             args.Problem.WallLines.Add(newWallLine);
             args.ActiveWallLine = newWallLine;
@@ -282,7 +282,7 @@ namespace bribeLio.DesignCalculator.WallBracing
         public virtual void RemoveWallLine(BindableWallLine WallLineToRemove)
             {
             int wallRemovedIndex = View.WallBracingProblem.WallLines.IndexOf(WallLineToRemove);
-            WallBracingProblem problem = WorkItem.Items.Get<WallBracingProblem>("Main Problem");
+            WallBracingProblem problem = WorkItem.Items.Get<WallBracingProblem>(Constants.EntityNames.MainProblem);
             WallLine line = problem.WallLines[wallRemovedIndex];
             WorkItem.Items.Remove(line);
             problem.WallLines.Remove(line);
@@ -308,7 +308,7 @@ namespace bribeLio.DesignCalculator.WallBracing
         /// <summary>
         /// This overload always requests the picture named "WallLineCenter".
         /// </summary>
-        public virtual void ShowImage(WallLineDimension dimensioin)
+        public virtual void ShowImage(WallLineDimension dimension)
             {
             var args = new EnumValueEventArgs();
             args.EnumValue = "WallLineCenter";
@@ -331,7 +331,7 @@ namespace bribeLio.DesignCalculator.WallBracing
         /// </summary>
         public virtual void UpdateProblem(BindableWallBracingProblem bindableProblem)
             {
-            var problem = (WallBracingProblem) WorkItem.Items.Get("Main Problem");
+            var problem = (WallBracingProblem) WorkItem.Items.Get(Constants.EntityNames.MainProblem);
             problem.SetToProblem(_Translator.Translate<WallBracingProblem>(bindableProblem));
             }
 
@@ -397,7 +397,7 @@ namespace bribeLio.DesignCalculator.WallBracing
             var args = new WallLineEventArgs();
             // The passed bindable line must be castable to WallLine, or the cast throws before any
             // subscriber is called.
-            args.WallLine = (WallLine)wallLine;
+            args.WallLine = wallLine;
             handler(this, args);
             }
         #endregion

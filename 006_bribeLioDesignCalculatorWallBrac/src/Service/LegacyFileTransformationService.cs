@@ -110,8 +110,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             {
                 // Once JobInformation has any child, a Walls element is required, and every child
                 // of Walls must carry all the attributes read below.
-                XmlNode wallLineCollection = jobInformationNode.SelectSingleNode("Walls");
-                foreach (XmlNode node in wallLineCollection)
+                XmlNode wallsNode = jobInformationNode.SelectSingleNode("Walls");
+                foreach (XmlNode node in wallsNode)
                 {
                     WallLine wallLine = new WallLine();
                     wallLine.Name = node.Attributes["WallLineName"].Value;
@@ -119,8 +119,8 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
                     wallLine.Height = this.getMM(node.Attributes["WallHeight"].Value);;
                     wallLine.MaxOpeningHeight = this.getMM(node.Attributes["MaxOpeningHeight"].Value);
                     // Only the exact text "True" counts as true, so "true" gives false.
-                    wallLine.HasStoneSlashMasonryVeneer= node.Attributes["StoneMasonryVeneer"].Value == "True" ? true:false;
-                    wallLine.IsContinuouslySheathed = node.Attributes["ContinuousSheathing"].Value == "True" ? true: false;
+                    wallLine.HasStoneSlashMasonryVeneer= node.Attributes["StoneMasonryVeneer"].Value == "True";
+                    wallLine.IsContinuouslySheathed = node.Attributes["ContinuousSheathing"].Value == "True";
                     wallLine.Location= EnumConversion.WallLocation(node.Attributes["WallLocation"].Value);
                     wallLine.ConditionSlashStory = EnumConversion.Condition2003(node.Attributes["ConditionStory"].Value);
                     wallLine.AlternateBracing = EnumConversion.BracingMethods(node.Attributes["AlternateBracingMethod"].Value);
@@ -207,9 +207,9 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             }
             return newWallLine;
         }
-        private double getMM(string inches)
+        private double getMM(string feetInches)
         {
-            return System.Convert.ToDouble(this._UomService.Convert(inches, UOM.FtInPrime16, UOM.MM));
+            return System.Convert.ToDouble(this._UomService.Convert(feetInches, UOM.FtInPrime16, UOM.MM));
         }
         #endregion Program Logic
     }

@@ -243,7 +243,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.WallBracingView
         {
             if (isItOkToChangeTheProblem())
             {
-                WallBracingProblem oldProblem = this.WorkItem.Items.Get<WallBracingProblem>("Main Problem");
+                WallBracingProblem oldProblem = this.WorkItem.Items.Get<WallBracingProblem>(Constants.EntityNames.MainProblem);
                 this.WorkItem.Items.Remove(oldProblem);
 
                 // remove all wall lines of the previous problem
@@ -253,7 +253,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.WallBracingView
                     this.WorkItem.Items.Remove(line);
                 }
 
-                WallBracingProblem newProblem = this.WorkItem.Items.AddNew<WallBracingProblem>("Main Problem");
+                WallBracingProblem newProblem = this.WorkItem.Items.AddNew<WallBracingProblem>(Constants.EntityNames.MainProblem);
                 WallLine mainWallLine = this.WorkItem.Items.AddNew<WallLine>(Guid.NewGuid().ToString());
 
                 newProblem.WallLines.Add(mainWallLine);

@@ -251,10 +251,10 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallBracingSo
 
             // IndexOf is 0-based, so the third of five solutions shows "3 of 5"; a solution
             // missing from the list shows "0 of 5".
-            int p = _SelectedMethodsSolutions.IndexOf(SelectedSolution) + 1;
-            int t = _SelectedMethodsSolutions.Count;
+            int position = _SelectedMethodsSolutions.IndexOf(SelectedSolution) + 1;
+            int count = _SelectedMethodsSolutions.Count;
 
-            SolutionCursorTextBox.Text = p + " of " + t;
+            SolutionCursorTextBox.Text = position + " of " + count;
         }
 
         /// <summary>

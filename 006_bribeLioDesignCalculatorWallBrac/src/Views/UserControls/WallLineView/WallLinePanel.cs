@@ -262,7 +262,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView
 			// enumerator over the list itself.
 			WallSegment[] sortedArray = segments.ToArray();
 
-			string untitle = "";
+			string gapLabel = "";
 			if ( solution.BracedWallLine.IsContinuouslySheathed )
 			{
 				brush = new HatchBrush( HatchStyle.ForwardDiagonal , Color.DarkBlue , Color.DarkKhaki );
@@ -270,11 +270,11 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView
 				{
 					IsContinuouslySheathed = true
 				}; 
-				untitle = method.Value;
+				gapLabel = method.Value;
 			}
 			else
 			{
-				untitle = "Unbraced";
+				gapLabel = "Unbraced";
 			}
 
 			foreach ( WallSegment segment in sortedArray )
@@ -286,7 +286,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView
 						// Wall starts unbraced and no bracing is at 0
 						double pixelLength	= segment.DistanceX;
 						string length = _presenter.ConvertMillimetersToFractionalFeet(pixelLength);
-						WallSegment newSegment	= new WallSegment( untitle, length, 0, pixelLength );
+						WallSegment newSegment	= new WallSegment( gapLabel, length, 0, pixelLength );
 						newSegment.Tag	= brush;
 						segments.Insert( index++,newSegment );
 					}
@@ -297,7 +297,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView
 					// Wall has spacing between two methods
 					double pixelLength	= (segment.DistanceX-tempSegment.EndX);
 					string length = _presenter.ConvertMillimetersToFractionalFeet(pixelLength);
-					WallSegment newSegment	= new WallSegment( untitle, length, tempSegment.EndX, (pixelLength+tempSegment.EndX) );
+					WallSegment newSegment	= new WallSegment( gapLabel, length, tempSegment.EndX, (pixelLength+tempSegment.EndX) );
 					newSegment.Tag	= brush;
 					segments.Insert( index++,newSegment );
 				}
@@ -316,7 +316,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Views.UserControls.WallLineView
 				string length = _presenter.ConvertMillimetersToFractionalFeet(pixelLength);
 				if ( tempSegment != null )
 				{
-					WallSegment newSegment	= new WallSegment( untitle, length, segments[segments.Count-1].EndX, (pixelLength+tempSegment.EndX) );
+					WallSegment newSegment	= new WallSegment( gapLabel, length, segments[segments.Count-1].EndX, (pixelLength+tempSegment.EndX) );
 					newSegment.Tag	= brush;
 					segments.Add( newSegment );
 				}
