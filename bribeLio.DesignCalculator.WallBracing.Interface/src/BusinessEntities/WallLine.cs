@@ -32,7 +32,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Interface.BusinessEntities
         { }
 
         [InjectionConstructor]
-        public WallLine([Dependency(Name = "Main Problem")] WallBracingProblem problem)
+        public WallLine([Dependency(Name = Constants.EntityNames.MainProblem)] WallBracingProblem problem)
         {
             SeismicWindDesignCategory = problem.SeismicWindDesignCategory;
             BuildingCode = problem.BuildingCode;
