@@ -348,11 +348,11 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             {
                 Bracing bracedWall = new Bracing(wall.Height);
                 // StartX and EndX are inch positions along the wall, while Distance and Length are
-                // stored in millimeters, so both go through extractInches. Example: StartX 24 and
+                // stored in millimeters, so both go through convertInchesToMillimeters. Example: StartX 24 and
                 // EndX 40 give Distance 609.6 mm and Length 406.4 mm.
-                bracedWall.Distance = extractInches(altBrace.StartX);
+                bracedWall.Distance = convertInchesToMillimeters(altBrace.StartX);
                 double length = (altBrace.EndX - altBrace.StartX);
-                bracedWall.Length = extractInches(length);
+                bracedWall.Length = convertInchesToMillimeters(length);
                 // An alternate panel's type comes from its own bracing method and product label. A
                 // standard panel's type comes from the output's method enum.
                 bracedWall.BracingType = getBracedType(altBrace.BracingMethod, altBrace.ProductLabel);
@@ -366,9 +366,9 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             foreach (IRCWallBracingCalculator.IIRCStandardBracingPanel stdBrace in stdPanels)
             {
                 Bracing bracedWall = new Bracing(wall.Height);
-                bracedWall.Distance = extractInches(stdBrace.StartX);
+                bracedWall.Distance = convertInchesToMillimeters(stdBrace.StartX);
                 double length = (stdBrace.EndX - stdBrace.StartX);
-                bracedWall.Length = extractInches(length);
+                bracedWall.Length = convertInchesToMillimeters(length);
                 bracedWall.BracingType = getBracedType(output.MethodEnum);
                 bracedWall.BracingType.Location = wall.Location;
                 bracedWall.BracingType.IsContinuouslySheathed = wall.IsContinuouslySheathed;
@@ -426,7 +426,7 @@ namespace bribeLio.DesignCalculator.WallBracing.Service
             return new BracingType(ilBracingTypeKey.Method8);
         }
 
-        protected double extractInches(double inchLength)
+        protected double convertInchesToMillimeters(double inchLength)
         {
             // Takes a value in inches and returns millimeters, passing it through the unit service
             // as a string. Every calculator coordinate comes back through here.
